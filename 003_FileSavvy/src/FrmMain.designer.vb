@@ -1,0 +1,55 @@
+Partial Class frmMain
+    Inherits ComponentFactory.Krypton.Toolkit.KryptonForm
+
+    Friend WithEvents sbr As System.Windows.Forms.StatusStrip
+    Friend WithEvents stlblStatus As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents il As System.Windows.Forms.ImageList
+    Friend WithEvents tsTools As System.Windows.Forms.ToolStrip
+    Friend WithEvents tsbFile As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbFolder As System.Windows.Forms.ToolStripButton
+    Friend WithEvents flow As Lassalle.Flow.AddFlow
+    Friend WithEvents tsbZip As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbFTP As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbTrash As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsMain As System.Windows.Forms.ToolStrip
+    Friend WithEvents tsbExecute As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbsDelete As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbEmail As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbNew As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbOpen As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbSave As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbPrint As System.Windows.Forms.ToolStripButton
+    Friend WithEvents toolStripSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbClone As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbHelp As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbComplete As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbSuccess As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbError As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbCopyAction As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbMove As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsbFileSystem As System.Windows.Forms.ToolStripButton
+    Friend WithEvents pg As System.Windows.Forms.PropertyGrid
+    Friend WithEvents mnuMain As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents EditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuClone As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbTimer As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuOpen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuPrintSetup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuPrint As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuPrintPreview As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbQuestion As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbsAlert As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbInput As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbStartPoint As System.Windows.Forms.ToolStripButton
+End Class
