@@ -4,7 +4,7 @@ Imports System.Configuration
 ''' Keeps all settings in one XML file per user, as rows of a DataTable keyed by setting name.
 ''' </summary>
 Public Class CustomFileSettingsProvider
-    Inherits Melvevan.Libraries.VelviTia.cBaseCustomSettingsProvider
+    Inherits Melvevan.Libraries.VelviTia.CustomSettings.cBaseSettingsProvider
 
     Private m_sFile As String
 

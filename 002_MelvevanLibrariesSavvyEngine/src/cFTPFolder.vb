@@ -125,7 +125,7 @@ Public Class cFTPFolder
         Dim lstPieces As New List(Of String)
 
         '   1) build the file name for the destination FTP procesing
-        Dim client As New Utilities.FTP.FTPclient(_Server, _UserName, _Password)
+        Dim client As New Utilities.FTP.FTPclient(_Server & ":" & Port, _UserName, _Password)
         ' DefaultPath gets a leading slash and loses trailing ones, e.g. "out/" becomes "/out".
         ' TrimEnd turns "/" into "", so files then go under the server root.
         Dim sFolderName As String = _DefaultPath

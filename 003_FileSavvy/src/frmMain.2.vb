@@ -254,7 +254,7 @@ Partial Public Class frmMain
         flow.DoDragDrop(GetType(cFolderNode), DragDropEffects.Move)
     End Sub
 
-    Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ' Closing is blocked while a map is running, before the user is asked about saving.
         If Not IsNothing(m_oMapProc) Then
@@ -285,7 +285,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Dim sFile As String
         Dim oImg As Image
@@ -531,7 +531,7 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub tsbClone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbClone.Click
+    Private Sub tsbClone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbClone.Click, mnuClone.Click
         For X As Integer = 0 To flow.SelectedItems.Count - 1
             If TypeOf flow.SelectedItems.Item(X) Is Lassalle.Flow.Node Then
                 CloneNode(CType(flow.SelectedItems.Item(X), Lassalle.Flow.Node))
@@ -727,5 +727,153 @@ Partial Public Class frmMain
         End If
     End Sub
 
+#Region "Context Menus"
+
+    Private Sub CloneToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloneToolStripMenuItem.Click
+        tsbClone.PerformClick()
+    End Sub
+
+    Private Sub DisabledToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DisabledToolStripMenuItem.Click
+        flow_DoubleClick(sender, e)
+    End Sub
+
+    Private Sub CompletionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CompletionToolStripMenuItem.Click
+        tsbComplete.PerformClick()
+    End Sub
+
+    Private Sub SuccessToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SuccessToolStripMenuItem.Click
+        tsbSuccess.PerformClick()
+    End Sub
+
+    Private Sub FailureToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FailureToolStripMenuItem.Click
+        tsbError.PerformClick()
+    End Sub
+
+    Private Sub CopyToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CopyToolStripMenuItem.Click
+        tsbCopyAction.PerformClick()
+    End Sub
+
+    Private Sub MoveToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MoveToolStripMenuItem.Click
+        tsbMove.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' The Actions item lists the selected step's node actions; choosing one runs it.
+    ''' </summary>
+    Private Sub cmsNode_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmsNode.Opening
+        Dim oBaseNode As cBaseNode = g_oMapMan.GetBaseNode(TryCast(flow.SelectedItem, Lassalle.Flow.Node))
+
+        ActionsToolStripMenuItem.DropDownItems.Clear()
+        If Not IsNothing(oBaseNode) Then
+            For Each oAction As cNodeAction In oBaseNode.Actions
+                ActionsToolStripMenuItem.DropDownItems.Add(oAction.DisplayName, Nothing, oAction.ActionEvent)
+            Next
+        End If
+        ActionsToolStripMenuItem.Enabled = ActionsToolStripMenuItem.HasDropDownItems
+    End Sub
+
+#End Region
+
+    Private Sub btnPropHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnPropHelp.Click
+        pg.HelpVisible = Not pg.HelpVisible
+    End Sub
+
+    Private Sub tsbDonate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDonate.Click
+        Try
+            Process.Start(My.Settings.Donate_URL)
+        Catch ex As Exception
+            MsgBox("The follow error occured : " & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Error")
+        End Try
+    End Sub
+
+    Private Sub tsbLicensing_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbLicensing.Click
+        Using oLicensing As New frmLicensing(My.Settings.ProductCode, My.Settings.SerialNumber)
+            oLicensing.ShowDialog()
+            My.Settings.SerialNumber = oLicensing.SerialNumber
+        End Using
+    End Sub
+
+#Region "Running the Map"
+
+    ''' <summary>
+    ''' Runs the map on a worker thread, so the window stays live and Stop can abort it.
+    ''' </summary>
+    Private Sub tsbExecute_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbExecute.Click
+        Dim oThread As Threading.Thread
+
+        g_oMapMan.ResetAllNodeStyles()
+        lvTaskInfo.Items.Clear()
+
+        m_oMapProc = New cMapProcessor(flow)
+        m_oMapProc.TaskFeedback = AddressOf TaskFeedback
+        m_oMapProc.TaskProgress = AddressOf TaskProgress
+        SetUIState()
+
+        oThread = New Threading.Thread(AddressOf m_oMapProc.Process)
+        oThread.IsBackground = True
+        oThread.SetApartmentState(Threading.ApartmentState.STA)
+        oThread.Start()
+    End Sub
+
+    Private Sub TaskFeedback(ByVal sTask As String, ByVal sMessage As String, ByVal sTime As String, ByVal sDetail As String, ByVal eStatus As cBaseNode.eNodeStatus)
+        Dim oItem As ListViewItem
+
+        If InvokeRequired Then
+            Invoke(New cBaseNode.TaskFeedbackDelegate(AddressOf TaskFeedback), sTask, sMessage, sTime, sDetail, eStatus)
+        Else
+            oItem = lvTaskInfo.Items.Add(sTask)
+            oItem.SubItems.Add(sMessage)
+            oItem.SubItems.Add(sTime)
+            oItem.SubItems.Add(sDetail)
+            If eStatus = cBaseNode.eNodeStatus.ensFailure Or eStatus = cBaseNode.eNodeStatus.ABORTED Then oItem.ForeColor = Color.Crimson
+            oItem.EnsureVisible()
+            stlblStatus.Text = sTask & " : " & sMessage
+        End If
+    End Sub
+
+    Private Sub TaskProgress(ByVal sMessage As String, ByVal iPercent As Integer)
+        If InvokeRequired Then
+            Invoke(New cBaseNode.TaskProgressDelegate(AddressOf TaskProgress), sMessage, iPercent)
+        Else
+            If sMessage <> "" Then tslblProgress.Text = sMessage
+            pbTask.Value = Math.Max(pbTask.Minimum, Math.Min(pbTask.Maximum, iPercent))
+        End If
+    End Sub
+
+    Private Sub m_oMapProc_StartNode(ByVal oNode As Lassalle.Flow.Node) Handles m_oMapProc.StartNode
+        If InvokeRequired Then
+            Invoke(New Action(Of Lassalle.Flow.Node)(AddressOf m_oMapProc_StartNode), oNode)
+        Else
+            m_oCurrentNode = oNode
+            tmrFlasher.Start()
+        End If
+    End Sub
+
+    Private Sub m_oMapProc_EndNode(ByVal oNode As Lassalle.Flow.Node) Handles m_oMapProc.EndNode
+        If InvokeRequired Then
+            Invoke(New Action(Of Lassalle.Flow.Node)(AddressOf m_oMapProc_EndNode), oNode)
+        Else
+            tmrFlasher.Stop()
+            m_oCurrentNode = Nothing
+            g_oMapMan.SetNodeAppearance(oNode)
+        End If
+    End Sub
+
+    Private Sub m_oMapProc_ProcessingComplete() Handles m_oMapProc.ProcessingComplete
+        If InvokeRequired Then
+            Invoke(New Action(AddressOf m_oMapProc_ProcessingComplete))
+        Else
+            tmrFlasher.Stop()
+            m_oCurrentNode = Nothing
+            m_oMapProc = Nothing
+            tsLabel.Text = ""
+            Cursor.Current = Cursors.Default
+            SetUIState()
+            ' A map started from the command line with "go" closes the window when it ends.
+            If m_bAutomatic Then Close()
+        End If
+    End Sub
+
+#End Region
 
 End Class

@@ -75,6 +75,11 @@ Partial Public Class frmMain
     ''' the old instance to the new one. Setting it to Nothing detaches them.
     ''' </summary>
     Private WithEvents m_oMapProc As cMapProcessor
+    Private m_oPrint As Lassalle.PrnFlow.PrnFlow
+    Private m_bAutomatic As Boolean
+    Private m_bClonX As Boolean
+    Private m_bFlash As Boolean
+    Private m_oCurrentNode As Lassalle.Flow.Node
 
 #End Region    'Variables
 

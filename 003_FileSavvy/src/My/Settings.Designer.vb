@@ -142,8 +142,13 @@ Namespace My
             End Set
         End Property
         
+        ' Upgrade reloads the settings, which raises SettingsLoaded again under Mono; this stops the
+        ' second pass from upgrading again.
+        Private m_bUpgrading As Boolean
+
         Private Sub MySettings_SettingsLoaded(ByVal sender As Object, ByVal e As System.Configuration.SettingsLoadedEventArgs) Handles Me.SettingsLoaded
-            If Me.ShouldUpgrade Then
+            If Me.ShouldUpgrade AndAlso Not m_bUpgrading Then
+                m_bUpgrading = True
                 MyBase.Upgrade()
                 Me.ShouldUpgrade = False
             End If
