@@ -263,65 +263,103 @@ Partial Class frmMain
         '
         'tsTools
         '
-        Me.tsTools.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbStartPoint, Me.tsbFile, Me.tsbFolder, Me.ToolStripSeparator5, Me.tsbZip, Me.tsbExtraction, Me.tsbFTP, Me.tsbTrash, Me.tsbEmail, Me.ToolStripSeparator8, Me.tsbDownload, Me.tsbCommandPrompt, Me.tsbLaunch, Me.tsbParser, Me.ToolStripSeparator9, Me.tsbFileSystem, Me.tsbTimer, Me.tsbQuestion, Me.tbsAlert, Me.tsbInput, Me.ToolStripSeparator10, Me.tsbVariable, Me.tbsDriveAdded})
         Me.tsTools.Dock = System.Windows.Forms.DockStyle.Left
         Me.tsTools.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.VerticalStackWithOverflow
+        Me.tsTools.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbStartPoint, Me.tsbFile, Me.tsbFolder, Me.ToolStripSeparator5, Me.tsbZip, Me.tsbExtraction, Me.tsbFTP, Me.tsbTrash, Me.tsbEmail, Me.ToolStripSeparator8, Me.tsbDownload, Me.tsbCommandPrompt, Me.tsbLaunch, Me.tsbParser, Me.ToolStripSeparator9, Me.tsbFileSystem, Me.tsbTimer, Me.tsbQuestion, Me.tbsAlert, Me.tsbInput, Me.ToolStripSeparator10, Me.tsbVariable, Me.tbsDriveAdded})
         Me.tsTools.Name = "tsTools"
+        Me.tsbStartPoint.AutoSize = False
         Me.tsbStartPoint.Name = "tsbStartPoint"
+        Me.tsbStartPoint.Size = New System.Drawing.Size(76, 22)
         Me.tsbStartPoint.Text = "Start"
         Me.tsbStartPoint.ToolTipText = "Start Event: the point where the map begins"
+        Me.tsbFile.AutoSize = False
         Me.tsbFile.Name = "tsbFile"
+        Me.tsbFile.Size = New System.Drawing.Size(76, 22)
         Me.tsbFile.Text = "File"
         Me.tsbFile.ToolTipText = "File: a file, or the place a file is copied or moved to"
+        Me.tsbFolder.AutoSize = False
         Me.tsbFolder.Name = "tsbFolder"
+        Me.tsbFolder.Size = New System.Drawing.Size(76, 22)
         Me.tsbFolder.Text = "Folder"
         Me.tsbFolder.ToolTipText = "Folder: a folder, or the place files are copied or moved to"
+        Me.tsbZip.AutoSize = False
         Me.tsbZip.Name = "tsbZip"
+        Me.tsbZip.Size = New System.Drawing.Size(76, 22)
         Me.tsbZip.Text = "Zip"
         Me.tsbZip.ToolTipText = "Zip: zips the incoming file or folder"
+        Me.tsbExtraction.AutoSize = False
         Me.tsbExtraction.Name = "tsbExtraction"
+        Me.tsbExtraction.Size = New System.Drawing.Size(76, 22)
         Me.tsbExtraction.Text = "Unzip"
         Me.tsbExtraction.ToolTipText = "Extraction: unpacks the incoming .zip into a folder"
+        Me.tsbFTP.AutoSize = False
         Me.tsbFTP.Name = "tsbFTP"
+        Me.tsbFTP.Size = New System.Drawing.Size(76, 22)
         Me.tsbFTP.Text = "FTP"
         Me.tsbFTP.ToolTipText = "FTP: uploads the incoming file or folder to an FTP server"
+        Me.tsbTrash.AutoSize = False
         Me.tsbTrash.Name = "tsbTrash"
+        Me.tsbTrash.Size = New System.Drawing.Size(76, 22)
         Me.tsbTrash.Text = "Delete"
         Me.tsbTrash.ToolTipText = "Delete: deletes the incoming file or folder"
+        Me.tsbEmail.AutoSize = False
         Me.tsbEmail.Name = "tsbEmail"
+        Me.tsbEmail.Size = New System.Drawing.Size(76, 22)
         Me.tsbEmail.Text = "Email"
         Me.tsbEmail.ToolTipText = "Email: sends a mail with the incoming file attached"
+        Me.tsbDownload.AutoSize = False
         Me.tsbDownload.Name = "tsbDownload"
+        Me.tsbDownload.Size = New System.Drawing.Size(76, 22)
         Me.tsbDownload.Text = "Download"
         Me.tsbDownload.ToolTipText = "Web Download: downloads a URL to a file"
+        Me.tsbCommandPrompt.AutoSize = False
         Me.tsbCommandPrompt.Name = "tsbCommandPrompt"
+        Me.tsbCommandPrompt.Size = New System.Drawing.Size(76, 22)
         Me.tsbCommandPrompt.Text = "Command"
         Me.tsbCommandPrompt.ToolTipText = "Command Prompt: runs a command line"
+        Me.tsbLaunch.AutoSize = False
         Me.tsbLaunch.Name = "tsbLaunch"
+        Me.tsbLaunch.Size = New System.Drawing.Size(76, 22)
         Me.tsbLaunch.Text = "Launch"
         Me.tsbLaunch.ToolTipText = "Launch Application: starts a program"
+        Me.tsbParser.AutoSize = False
         Me.tsbParser.Name = "tsbParser"
+        Me.tsbParser.Size = New System.Drawing.Size(76, 22)
         Me.tsbParser.Text = "Replace"
         Me.tsbParser.ToolTipText = "Search & Replace: rewrites a text file by regular expression"
+        Me.tsbFileSystem.AutoSize = False
         Me.tsbFileSystem.Name = "tsbFileSystem"
+        Me.tsbFileSystem.Size = New System.Drawing.Size(76, 22)
         Me.tsbFileSystem.Text = "Watch"
         Me.tsbFileSystem.ToolTipText = "File System Event: waits for a change in a folder"
+        Me.tsbTimer.AutoSize = False
         Me.tsbTimer.Name = "tsbTimer"
+        Me.tsbTimer.Size = New System.Drawing.Size(76, 22)
         Me.tsbTimer.Text = "Timer"
         Me.tsbTimer.ToolTipText = "Timer Event: waits for a time"
+        Me.tsbQuestion.AutoSize = False
         Me.tsbQuestion.Name = "tsbQuestion"
+        Me.tsbQuestion.Size = New System.Drawing.Size(76, 22)
         Me.tsbQuestion.Text = "Question"
         Me.tsbQuestion.ToolTipText = "Question: asks the user Yes or No"
+        Me.tbsAlert.AutoSize = False
         Me.tbsAlert.Name = "tbsAlert"
+        Me.tbsAlert.Size = New System.Drawing.Size(76, 22)
         Me.tbsAlert.Text = "Alert"
         Me.tbsAlert.ToolTipText = "Alert: shows a message to the user"
+        Me.tsbInput.AutoSize = False
         Me.tsbInput.Name = "tsbInput"
+        Me.tsbInput.Size = New System.Drawing.Size(76, 22)
         Me.tsbInput.Text = "Input"
         Me.tsbInput.ToolTipText = "User Input: asks the user for a value"
+        Me.tsbVariable.AutoSize = False
         Me.tsbVariable.Name = "tsbVariable"
+        Me.tsbVariable.Size = New System.Drawing.Size(76, 22)
         Me.tsbVariable.Text = "Variable"
         Me.tsbVariable.ToolTipText = "Variable: stores the value of a Store link"
+        Me.tbsDriveAdded.AutoSize = False
         Me.tbsDriveAdded.Name = "tbsDriveAdded"
+        Me.tbsDriveAdded.Size = New System.Drawing.Size(76, 22)
         Me.tbsDriveAdded.Text = "Drive"
         Me.tbsDriveAdded.ToolTipText = "Drive Added"
         Me.tbsDriveAdded.Visible = False
@@ -372,11 +410,13 @@ Partial Class frmMain
         Me.kscRight.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.kscRight.Panel1.Controls.Add(Me.khpProperties)
         Me.kscRight.Panel2.Controls.Add(Me.khgLog)
-        Me.kscRight.SplitterDistance = 280
+        Me.kscRight.Size = New System.Drawing.Size(320, 600)
+        Me.kscRight.SplitterDistance = 300
         Me.KryptonSplitContainer.Dock = System.Windows.Forms.DockStyle.Fill
         Me.KryptonSplitContainer.Name = "KryptonSplitContainer"
         Me.KryptonSplitContainer.Panel1.Controls.Add(Me.khgMap)
         Me.KryptonSplitContainer.Panel2.Controls.Add(Me.kscRight)
+        Me.KryptonSplitContainer.Size = New System.Drawing.Size(920, 600)
         Me.KryptonSplitContainer.SplitterDistance = 560
         '
         'sbr
