@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class PersistenceTests
 
-    Private Shared ReadOnly StepTypes As Type() = {GetType(cStartEvent), GetType(cFileNode), GetType(cFolderNode), GetType(cZIP),
+    Friend Shared ReadOnly StepTypes As Type() = {GetType(cStartEvent), GetType(cFileNode), GetType(cFolderNode), GetType(cZIP),
         GetType(cExtraction), GetType(cFTPFolder), GetType(cDelete), GetType(cEmail), GetType(cWebDownload), GetType(cCommandPrompt),
         GetType(cLaunch), GetType(cFileParser), GetType(cFileSystemEvent), GetType(cTimerEvent), GetType(cQuestion), GetType(cAlert),
         GetType(cInput), GetType(cVariable)}
