@@ -4,7 +4,7 @@
 set -o pipefail
 cd "$(dirname "$0")/.."
 dotnet build FileSavvy.slnx -v q -nologo || exit 1
-export MONO_IOMAP=all MONO_MANAGED_WATCHER=1 ComSpec="$PWD/stubs/bin/cmd" PATH="$PWD/stubs/bin:$PATH"
+export MONO_IOMAP=all MONO_MANAGED_WATCHER=1 ComSpec="$PWD/stubs/commands/cmd" PATH="$PWD/stubs/commands:$PATH"
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 out=$(mktemp)
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/FileSavvy.Tests.dll -parallel none -noappdomain "$@" 2>&1 | tee "$out"
