@@ -47,9 +47,36 @@ Namespace Lassalle.Flow
         Friend m_oFlow As AddFlow
         Public Property Tag As Object
         Public Property Url As String = ""
-        Public Property Text As String = ""
-        Public Property DrawColor As Color = Color.Black
-        Public Property DrawWidth As Integer = 1
+        Private m_Text As String = ""
+        Public Property Text As String
+            Get
+                Return m_Text
+            End Get
+            Set(ByVal value As String)
+                m_Text = value
+                Changed()
+            End Set
+        End Property
+        Private m_DrawColor As Color = Color.Black
+        Public Property DrawColor As Color
+            Get
+                Return m_DrawColor
+            End Get
+            Set(ByVal value As Color)
+                m_DrawColor = value
+                Changed()
+            End Set
+        End Property
+        Private m_DrawWidth As Integer = 1
+        Public Property DrawWidth As Integer
+            Get
+                Return m_DrawWidth
+            End Get
+            Set(ByVal value As Integer)
+                m_DrawWidth = value
+                Changed()
+            End Set
+        End Property
         Public Property Font As Font
         Public Property Tooltip As String = ""
         Public Property OwnerDraw As Boolean
@@ -64,6 +91,11 @@ Namespace Lassalle.Flow
             End Set
         End Property
 
+        ''' <summary>Repaints the diagram after a change of looks.</summary>
+        Protected Sub Changed()
+            If m_oFlow IsNot Nothing Then m_oFlow.Invalidate()
+        End Sub
+
         Friend MustOverride Function HitTest(ByVal pt As PointF) As Boolean
         Friend MustOverride Sub Draw(ByVal g As Graphics, ByVal oFont As Font, ByVal bSelected As Boolean)
     End Class
@@ -71,9 +103,36 @@ Namespace Lassalle.Flow
     Public Class Node
         Inherits Item
 
+        Private m_Location As PointF
         Public Property Location As PointF
-        Public Property Size As SizeF = New SizeF(60, 40)
-        Public Property GradientColor As Color = Color.LightSteelBlue
+            Get
+                Return m_Location
+            End Get
+            Set(ByVal value As PointF)
+                m_Location = value
+                Changed()
+            End Set
+        End Property
+        Private m_Size As SizeF = New SizeF(60, 40)
+        Public Property Size As SizeF
+            Get
+                Return m_Size
+            End Get
+            Set(ByVal value As SizeF)
+                m_Size = value
+                Changed()
+            End Set
+        End Property
+        Private m_GradientColor As Color = Color.LightSteelBlue
+        Public Property GradientColor As Color
+            Get
+                Return m_GradientColor
+            End Get
+            Set(ByVal value As Color)
+                m_GradientColor = value
+                Changed()
+            End Set
+        End Property
         Public Property ImageIndex As Integer = -1
         Public Property Shadow As New ShadowProp
         Public Property Shape As New ShapeProp
@@ -148,7 +207,16 @@ Namespace Lassalle.Flow
         Public Property Line As New LineProp
         Public Property ArrowOrg As New ArrowProp With {.Style = ArrowStyle.None}
         Public Property ArrowDst As New ArrowProp
-        Public Property DashStyle As DashStyle = DashStyle.Solid
+        Private m_DashStyle As DashStyle = DashStyle.Solid
+        Public Property DashStyle As DashStyle
+            Get
+                Return m_DashStyle
+            End Get
+            Set(ByVal value As DashStyle)
+                m_DashStyle = value
+                Changed()
+            End Set
+        End Property
         Public Property BackMode As BackMode
 
         Public Sub New()
