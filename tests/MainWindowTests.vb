@@ -25,7 +25,7 @@ Public Class MainWindowTests
     Private Sub DismissDialogs(ByVal sender As Object, ByVal e As EventArgs)
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToList()
             If oForm IsNot m_oWindow AndAlso oForm.Modal Then
-                m_lstDialogs.Add(oForm.Text)
+                m_lstDialogs.Add(oForm.GetType().Name & " " & oForm.Text)
                 oForm.Close()
             End If
         Next
@@ -229,6 +229,26 @@ Public Class MainWindowTests
         Assert.Equal(2, aRows.Length)
         Assert.Equal("User Action|Processing Aborted", aRows(0))
         Assert.StartsWith(CType(oSlow.Tag, cBaseNode).DisplayText & "|Timer fired at", aRows(1))
+    End Sub
+
+    <Fact>
+    Public Sub TheNodeMenuListsAndRunsTheStepsActions()
+        Dim oFile As Node = Drop(New DataObject(DataFormats.FileDrop, {m_oTemp.File("act.txt")})).Single()
+        SelectItems(oFile)
+        Assert.Same(m_oWindow.cmsNode, m_oWindow.flow.ContextMenuStrip)
+        GetType(frmMain).GetMethod("cmsNode_Opening", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m_oWindow, {m_oWindow.cmsNode, New System.ComponentModel.CancelEventArgs})
+        Dim aItems() As ToolStripItem = m_oWindow.ActionsToolStripMenuItem.DropDownItems.Cast(Of ToolStripItem).ToArray()
+        Assert.Equal({"Open File", "Browse containing Folder"}, aItems.Select(Function(i) i.Text))
+        aItems(1).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub HelpAboutAndPrintPreviewOpenTheirDialogs()
+        AddStep(Of cStartEvent)()
+        m_oWindow.AboutToolStripMenuItem.PerformClick()
+        m_oWindow.mnuPrintPreview.PerformClick()
+        Assert.StartsWith("frmAbout About ", m_lstDialogs(1))
+        Assert.StartsWith("PrintPreviewDialog", m_lstDialogs(2))
     End Sub
 
 End Class
