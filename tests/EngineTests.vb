@@ -74,6 +74,17 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub AWaitingLinkRunsOnlyOnceAllInLinksHaveRun()
+        Dim m As New MapBuilder
+        Dim oJoin As Node = m.Marker("Join")
+        m.Link(cBaseLink.eLinkType.PASS, m.Add(Of cStartEvent)("First"), oJoin)
+        m.Link(cBaseLink.eLinkType.PASS, m.Add(Of cStartEvent)("Second"), oJoin)
+        m.Link(cBaseLink.eLinkType.PASS, oJoin, m.Marker("After")).WaitsForNodeInLinks = True
+        m.Run()
+        Assert.Equal({"Second:ensSuccess", "Join:ensSuccess", "First:ensSuccess", "Join:ensSuccess", "After:ensSuccess"}, m.Tasks())
+    End Sub
+
+    <Fact>
     Public Sub LinksRunInTheirOrder()
         Dim m As New MapBuilder
         Dim oStart As Node = m.Add(Of cStartEvent)("Start")
