@@ -37,7 +37,7 @@ Public Class MapBuilder
     ''' <summary>The tasks that reported, in order, as "task:status".</summary>
     Public Function Tasks() As String()
         SyncLock Log
-            Return Log.Select(Function(s) s.Split("|"c)(0) & ":" & s.Split("|"c)(3)).ToArray()
+            Return Log.Select(Function(s) s.Split("|"c)).Select(Function(a) a(0) & ":" & a(3)).ToArray()
         End SyncLock
     End Function
 

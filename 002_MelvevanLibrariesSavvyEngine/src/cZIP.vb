@@ -20,17 +20,18 @@ Public Class cZIP
     Protected Overrides Sub InternalExecute(ByVal oInput As Object, ByRef oOutput As Object)
         Dim sSrc As String = cVariableManager.ReplaceVariableStrings("%1", oInput)
         Dim sZip As String = cVariableManager.ReplaceVariableStrings(ZipFileName, sSrc)
+        Dim bMove As Boolean = TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move
 
         If OverwriteExisting AndAlso File.Exists(sZip) Then File.Delete(sZip)
 
         If Directory.Exists(sSrc) Then
             ZipFile.CreateFromDirectory(sSrc, sZip, CompressionLevel.Optimal, False)
-            If TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move Then Directory.Delete(sSrc, True)
+            If bMove Then Directory.Delete(sSrc, True)
         ElseIf File.Exists(sSrc) Then
             Using oArchive As ZipArchive = ZipFile.Open(sZip, ZipArchiveMode.Create)
                 oArchive.CreateEntryFromFile(sSrc, Path.GetFileName(sSrc), CompressionLevel.Optimal)
             End Using
-            If TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move Then File.Delete(sSrc)
+            If bMove Then File.Delete(sSrc)
         Else
             SetTaskError("The Source [" & sSrc & "] does not exist as a file or a folder.")
             Exit Sub
