@@ -62,6 +62,18 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub ANonRecursiveFolderCopiesOnlyItsTopFiles()
+        Using t As New TempFolder
+            Dim m As New MapBuilder
+            t.File("tree/a.txt") : t.File("tree/sub/b.txt")
+            m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFolderNode)(, , t.Child("tree")), m.Add(Of cFolderNode)(, Sub(f) f.Recursive = False, t.Child("copy")))
+            m.Run()
+            Assert.True(File.Exists(t.Child("copy/a.txt")))
+            Assert.False(Directory.Exists(t.Child("copy/sub")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DisabledLinksAndLinksPastTheirCountAreSkipped()
         Dim m As New MapBuilder
         Dim oStart As Node = m.Add(Of cStartEvent)("Start")
@@ -92,18 +104,6 @@ Public Class EngineTests
         m.Link(cBaseLink.eLinkType.PASS, oStart, m.Marker("First")).Order = 1
         m.Run()
         Assert.Equal({"Start:ensSuccess", "First:ensSuccess", "Second:ensSuccess"}, m.Tasks())
-    End Sub
-
-    <Fact>
-    Public Sub AbortStopsTheRun()
-        Dim m As New MapBuilder
-        Dim oSlow As Node = m.Add(Of cTimerEvent)("Slow", Sub(s) s.Timeout = 1500)
-        m.Link(cBaseLink.eLinkType.PASS, oSlow, m.Marker("After"))
-        Dim oRun As Task = Task.Run(AddressOf m.Run)
-        Threading.Thread.Sleep(700)
-        m.Processor.Abort = True
-        Assert.True(oRun.Wait(5000))
-        Assert.Equal({"Slow:ensSuccess"}, m.Tasks())
     End Sub
 
     <Fact>

@@ -87,15 +87,15 @@ Public Class StepTests
     End Sub
 
     <Fact>
-    Public Sub ZipThenUnpackAFolderTree()
+    Public Sub ZipThenMoveIntoUnpackAFolderTree()
         Using t As New TempFolder
             Dim m As New MapBuilder
             t.File("tree/a.txt", "a") : t.File("tree/sub/b.txt", "b")
             Dim oZip As Node = m.Add(Of cZIP)()
             m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFolderNode)(, , t.Child("tree")), oZip)
-            m.Link(cBaseLink.eLinkType.COPY, oZip, m.Add(Of cExtraction)(, Sub(x) x.Folder = t.Child("out")))
+            m.Link(cBaseLink.eLinkType.MOVE, oZip, m.Add(Of cExtraction)(, Sub(x) x.Folder = t.Child("out")))
             m.Run()
-            Assert.True(File.Exists(t.Child("tree.zip")))
+            Assert.False(File.Exists(t.Child("tree.zip")))
             Assert.Equal("a", File.ReadAllText(t.Child("out/a.txt")))
             Assert.Equal("b", File.ReadAllText(t.Child("out/sub/b.txt")))
         End Using
@@ -117,20 +117,24 @@ Public Class StepTests
 
     <Fact>
     Public Sub CommandOutputFlowsOnAndAFailingCommandFails()
-        Dim m As New MapBuilder
-        Dim oEcho As Node = m.Add(Of cCommandPrompt)("Echo", Sub(c) c.Command = "echo /tmp/from-command")
-        m.Link(cBaseLink.eLinkType.SUCCESS, oEcho, m.Add(Of cFileNode)("Next", Sub(f) f.FileName = "%1"))
-        m.Add(Of cCommandPrompt)("Fail", Sub(c) c.Command = "exit 4")
-        m.Run()
-        Assert.Contains("Next|/tmp/from-command||ensSuccess", m.Log)
-        Assert.Contains(m.Log, Function(s) s.StartsWith("Fail|exit 4|Process exited with Code : 4") AndAlso s.EndsWith("ensFailure"))
+        Using t As New TempFolder
+            Dim m As New MapBuilder
+            Dim oCat As Node = m.Add(Of cCommandPrompt)("Cat", Sub(c) c.Command = "cat ""%1""")
+            m.Link(cBaseLink.eLinkType.PASS, m.Add(Of cFileNode)(, , t.File("a space.txt", "/tmp/from-command")), oCat)
+            m.Link(cBaseLink.eLinkType.SUCCESS, oCat, m.Add(Of cFileNode)("Next", Sub(f) f.FileName = "%1"))
+            m.Add(Of cCommandPrompt)("Fail", Sub(c) c.Command = "exit 4")
+            m.Run()
+            Assert.Contains("Next|/tmp/from-command||ensSuccess", m.Log)
+            Assert.Contains(m.Log, Function(s) s.StartsWith("Fail|exit 4|Process exited with Code : 4") AndAlso s.EndsWith("ensFailure"))
+        End Using
     End Sub
 
     <Fact>
-    Public Sub EmailSendsTheIncomingFileAsAnAttachment()
+    Public Sub EmailSendsTheIncomingFileAsAnAttachmentAndAMoveRemovesIt()
         Using t As New TempFolder, oServer As New TestServer("smtp")
             Dim m As New MapBuilder
-            m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFileNode)(, , t.File("report.txt", "numbers")),
+            Dim sFile As String = t.File("report.txt", "numbers")
+            m.Link(cBaseLink.eLinkType.MOVE, m.Add(Of cFileNode)(, , sFile),
                    m.Add(Of cEmail)("Mail", Sub(e)
                                                 e.Server = "127.0.0.1"
                                                 e.Port = oServer.Port
@@ -141,16 +145,19 @@ Public Class StepTests
             Assert.EndsWith("ensSuccess", m.Log(1))
             Dim sMail As String = oServer.WaitForOutput("report.txt")
             Assert.Contains("user@example.test", sMail)
+            Assert.Contains("name=report.txt", sMail)
+            Assert.Contains(Convert.ToBase64String(Text.Encoding.ASCII.GetBytes("numbers")), sMail)
+            Assert.False(File.Exists(sFile))
         End Using
     End Sub
 
     <Fact>
     Public Sub WebDownloadSavesAFileAndAMissingUrlFails()
         Using t As New TempFolder, oServer As New TestServer("http")
-            File.WriteAllText(Path.Combine(oServer.Root, "page.txt"), "served")
+            File.WriteAllText(Path.Combine(oServer.Root, "a page.txt"), "served")
             Dim m As New MapBuilder
             m.Add(Of cWebDownload)("Get", Sub(w)
-                                              w.Url = "http://127.0.0.1:" & oServer.Port & "/page.txt"
+                                              w.Url = "http://127.0.0.1:" & oServer.Port & "/a%20page.txt"
                                               w.FileName = t.Child("page.txt")
                                           End Sub)
             m.Add(Of cWebDownload)("Missing", Sub(w)
@@ -164,11 +171,11 @@ Public Class StepTests
     End Sub
 
     <Fact>
-    Public Sub VariableStoresAValueThatLaterStepsRead()
+    Public Sub VariableStoresAValueBeforeTheStepsOtherLinksRun()
         Dim m As New MapBuilder
         Dim oEcho As Node = m.Add(Of cCommandPrompt)("Echo", Sub(c) c.Command = "echo stored")
         m.Link(cBaseLink.eLinkType.STORE, oEcho, m.Add(Of cVariable)(, Sub(v) v.Name = "Saved"))
-        m.Link(cBaseLink.eLinkType.PASS, oEcho, m.Add(Of cFileNode)("Reader", Sub(f) f.FileName = "/x/%Saved%")).Order = 2
+        m.Link(cBaseLink.eLinkType.PASS, oEcho, m.Add(Of cFileNode)("Reader", Sub(f) f.FileName = "/x/%Saved%"))
         m.Run()
         Assert.Contains("Reader|/x/stored||ensSuccess", m.Log)
     End Sub

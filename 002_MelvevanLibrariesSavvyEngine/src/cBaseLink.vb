@@ -9,7 +9,8 @@ Imports System.Drawing.Drawing2D
 Public Class cBaseLink
 
     ''' <summary>
-    ''' The engine's names and the UI's names for the same six values.
+    ''' The engine's names and the UI's names for the same six values. STORE is the lowest, so that
+    ''' at equal Order a value is stored before the step's other links run.
     ''' </summary>
     Public Enum eLinkType
         eltForward = 0
@@ -17,7 +18,7 @@ Public Class cBaseLink
         eltOnFailure = 2
         eltFSDirectory = 3
         eltFSFile = 4
-        eltWaitAll = 5
+        eltWaitAll = -1
         PASS = eltForward
         SUCCESS = eltOnSuccess
         FAILURE = eltOnFailure

@@ -2,7 +2,8 @@ Imports System.ComponentModel
 Imports Melvevan.Libraries.VelviTia
 
 ''' <summary>
-''' Sends a mail, with the incoming file attached when there is one, and passes the input on.
+''' Sends a mail, with the incoming file attached when there is one, and passes the input on. A
+''' Move link removes the attached file once the mail is sent.
 ''' </summary>
 <Serializable()> _
 Public Class cEmail
@@ -21,6 +22,7 @@ Public Class cEmail
         General.SendEmail(cVariableManager.ReplaceVariableStrings(Message, oInput), sAttachment,
                           cVariableManager.ReplaceVariableStrings([To], oInput), cVariableManager.ReplaceVariableStrings(CC, oInput),
                           From, cVariableManager.ReplaceVariableStrings(Subject, oInput), Server, Port, UserName, Password)
+        If sAttachment <> "" AndAlso TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move Then IO.File.Delete(sAttachment)
 
         oOutput = oInput
         SetTaskSuccess("Mail sent to " & [To], sAttachment)

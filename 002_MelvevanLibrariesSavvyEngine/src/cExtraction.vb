@@ -3,7 +3,8 @@ Imports System.IO
 Imports System.IO.Compression
 
 ''' <summary>
-''' Unpacks the incoming .zip into a folder and passes the folder on.
+''' Unpacks the incoming .zip into a folder and passes the folder on. A Move link removes the .zip
+''' once it is unpacked.
 ''' </summary>
 <Serializable()> _
 Public Class cExtraction
@@ -39,6 +40,7 @@ Public Class cExtraction
                 End If
             Next
         End Using
+        If TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move Then File.Delete(sZip)
 
         oOutput = sDest
         SetTaskSuccess(sZip, sDest)

@@ -172,16 +172,18 @@ Public Class cFolderNode
     End Sub
 
     ''' <summary>
-    ''' Depth-first: subfolders are always walked before the files of sPath. sMask filters file
+    ''' Depth-first: with Recursive on, subfolders are walked before the files of sPath. sMask filters file
     ''' names only, never folder names.
     ''' </summary>
     Private Sub OperateOnFiles(ByVal sDestPath As String, ByVal sPath As String,
                                ByVal sMask As String, ByVal bMove As Boolean, ByVal sRoot As String)
 
         '   recurse into child folders
-        For Each sSub As String In Directory.GetDirectories(sPath)
-            OperateOnFiles(sDestPath, sSub, sMask, bMove, sRoot)
-        Next
+        If m_bRecursive Then
+            For Each sSub As String In Directory.GetDirectories(sPath)
+                OperateOnFiles(sDestPath, sSub, sMask, bMove, sRoot)
+            Next
+        End If
 
         '   Copy/Move files in sPath to our folder
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Resolves the placeholders in a step's settings: %1 is the input, %2 the second value and
+''' Resolves the placeholders in a step's settings: %1 is the input, %2 the second value (when one is given) and
 ''' %Name% the value a variable step stored under Name during the current run.
 ''' </summary>
 Public Class cVariableManager
@@ -25,7 +25,9 @@ Public Class cVariableManager
                 sText = sText.Replace("%" & oVariable.Key & "%", oVariable.Value)
             Next
         End SyncLock
-        Return sText.Replace("%1", ValueText(oInput)).Replace("%2", ValueText(oSecond))
+        sText = sText.Replace("%1", ValueText(oInput))
+        If oSecond IsNot Nothing Then sText = sText.Replace("%2", ValueText(oSecond))
+        Return sText
     End Function
 
     Private Shared Function ValueText(ByVal oValue As Object) As String
