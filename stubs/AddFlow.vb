@@ -405,6 +405,11 @@ Namespace Lassalle.Flow
             Return oHit
         End Function
 
+        ''' <summary>Plain keys are the diagram's own input, not menu mnemonics.</summary>
+        Protected Overrides Function IsInputChar(ByVal charCode As Char) As Boolean
+            Return True
+        End Function
+
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             Focus()
             Dim oHit As Item = GetItemAt(PointToAddFlow(e.Location))

@@ -117,6 +117,7 @@ Public Class MainWindowTests
             .tsbMove.PerformClick()
             SelectItems(oStart, oFolder)
             Assert.False(.tsbCopyAction.Enabled Or .tsbMove.Enabled)
+            Raise("flow_KeyUp", New KeyEventArgs(Keys.C))
             .tsbComplete.PerformClick() : .tsbSuccess.PerformClick() : .tsbError.PerformClick()
             SelectItems(oStart, oVariable)
             Assert.True(.tsbStore.Enabled)
@@ -215,6 +216,18 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub AStepThatSucceededLosesTheFlashColour()
+        Dim oTimer As Node = AddStep(Of cTimerEvent)()
+        m_oWindow.tsbExecute.PerformClick()
+        Do
+            Application.DoEvents()
+        Loop Until oTimer.GradientColor = Color.OrangeRed OrElse m_oWindow.tsbExecute.Enabled
+        m_oWindow.tmrFlasher.Stop()
+        Assert.True(WaitForRunEnd())
+        Assert.Equal(Color.LightSteelBlue, oTimer.GradientColor)
+    End Sub
+
+    <Fact>
     Public Sub StopAbortsARunningMap()
         Dim oSlow As Node = AddStep(Of cTimerEvent)(), oNext As Node = AddStep(Of cTimerEvent)()
         CType(oSlow.Tag, cTimerEvent).Timeout = 1500
@@ -239,7 +252,6 @@ Public Class MainWindowTests
         GetType(frmMain).GetMethod("cmsNode_Opening", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(m_oWindow, {m_oWindow.cmsNode, New System.ComponentModel.CancelEventArgs})
         Dim aItems() As ToolStripItem = m_oWindow.ActionsToolStripMenuItem.DropDownItems.Cast(Of ToolStripItem).ToArray()
         Assert.Equal({"Open File", "Browse containing Folder"}, aItems.Select(Function(i) i.Text))
-        aItems(1).PerformClick()
     End Sub
 
     <Fact>

@@ -267,6 +267,7 @@ Partial Class frmMain
         Me.tsTools.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.VerticalStackWithOverflow
         Me.tsTools.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbStartPoint, Me.tsbFile, Me.tsbFolder, Me.ToolStripSeparator5, Me.tsbZip, Me.tsbExtraction, Me.tsbFTP, Me.tsbTrash, Me.tsbEmail, Me.ToolStripSeparator8, Me.tsbDownload, Me.tsbCommandPrompt, Me.tsbLaunch, Me.tsbParser, Me.ToolStripSeparator9, Me.tsbFileSystem, Me.tsbTimer, Me.tsbQuestion, Me.tbsAlert, Me.tsbInput, Me.ToolStripSeparator10, Me.tsbVariable, Me.tbsDriveAdded})
         Me.tsTools.Name = "tsTools"
+        Me.tsTools.ShowItemToolTips = False
         Me.tsTools.AutoSize = False
         Me.tsTools.Size = New System.Drawing.Size(84, 600)
         Me.tsbStartPoint.AutoSize = False

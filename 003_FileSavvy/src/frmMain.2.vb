@@ -493,23 +493,32 @@ Partial Public Class frmMain
         lvTaskInfo.Items.Clear()
     End Sub
 
+    ''' <summary>
+    ''' Keys and menus reach these buttons (and Clone) through PerformClick, which under Mono fires
+    ''' even on a disabled button, so each handler returns while its button is disabled.
+    ''' </summary>
     Private Sub tsbCopyAction_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbCopyAction.Click
+        If Not tsbCopyAction.Enabled Then Exit Sub
         g_oMapMan.SetOrCreateLink(cBaseLink.eLinkType.COPY)
     End Sub
 
     Private Sub tsbMove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbMove.Click
+        If Not tsbMove.Enabled Then Exit Sub
         g_oMapMan.SetOrCreateLink(cBaseLink.eLinkType.MOVE)
     End Sub
 
     Private Sub tsbComplete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbComplete.Click
+        If Not tsbComplete.Enabled Then Exit Sub
         g_oMapMan.SetOrCreateLink(cBaseLink.eLinkType.PASS)
     End Sub
 
     Private Sub tsbSuccess_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbSuccess.Click
+        If Not tsbSuccess.Enabled Then Exit Sub
         g_oMapMan.SetOrCreateLink(cBaseLink.eLinkType.SUCCESS)
     End Sub
 
     Private Sub tsbError_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbError.Click
+        If Not tsbError.Enabled Then Exit Sub
         g_oMapMan.SetOrCreateLink(cBaseLink.eLinkType.FAILURE)
     End Sub
 
@@ -532,6 +541,7 @@ Partial Public Class frmMain
 
 
     Private Sub tsbClone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbClone.Click, mnuClone.Click
+        If Not tsbClone.Enabled Then Exit Sub
         For X As Integer = 0 To flow.SelectedItems.Count - 1
             If TypeOf flow.SelectedItems.Item(X) Is Lassalle.Flow.Node Then
                 CloneNode(CType(flow.SelectedItems.Item(X), Lassalle.Flow.Node))
@@ -855,6 +865,9 @@ Partial Public Class frmMain
         Else
             tmrFlasher.Stop()
             m_oCurrentNode = Nothing
+            ' Back to the idle colour first, so that no step keeps the flash colour; a failed step
+            ' then turns Crimson.
+            oNode.GradientColor = Color.LightSteelBlue
             g_oMapMan.SetNodeAppearance(oNode)
         End If
     End Sub
