@@ -216,6 +216,13 @@ Public MustInherit Class cBaseNode
     Protected Sub SetTaskProgress(ByVal dPercent As Double)
         SetTaskProgress("", CInt(dPercent))
     End Sub
+
+    ''' <summary>
+    ''' True when the input came through a Move link, so the step removes its source once done.
+    ''' </summary>
+    Protected Shared Function CameThroughMove(ByVal oInput As Object) As Boolean
+        Return TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move
+    End Function
 #End Region
 
 End Class

@@ -22,7 +22,7 @@ Public Class cEmail
         General.SendEmail(cVariableManager.ReplaceVariableStrings(Message, oInput), sAttachment,
                           cVariableManager.ReplaceVariableStrings([To], oInput), cVariableManager.ReplaceVariableStrings(CC, oInput),
                           From, cVariableManager.ReplaceVariableStrings(Subject, oInput), Server, Port, UserName, Password)
-        If sAttachment <> "" AndAlso TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move Then IO.File.Delete(sAttachment)
+        If sAttachment <> "" AndAlso CameThroughMove(oInput) Then IO.File.Delete(sAttachment)
 
         oOutput = oInput
         SetTaskSuccess("Mail sent to " & [To], sAttachment)

@@ -40,7 +40,7 @@ Public Class cExtraction
                 End If
             Next
         End Using
-        If TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move Then File.Delete(sZip)
+        If CameThroughMove(oInput) Then File.Delete(sZip)
 
         oOutput = sDest
         SetTaskSuccess(sZip, sDest)

@@ -20,7 +20,7 @@ Public Class cZIP
     Protected Overrides Sub InternalExecute(ByVal oInput As Object, ByRef oOutput As Object)
         Dim sSrc As String = cVariableManager.ReplaceVariableStrings("%1", oInput)
         Dim sZip As String = cVariableManager.ReplaceVariableStrings(ZipFileName, sSrc)
-        Dim bMove As Boolean = TypeOf oInput Is cFSOperation AndAlso CType(oInput, cFSOperation).Move
+        Dim bMove As Boolean = CameThroughMove(oInput)
 
         If OverwriteExisting AndAlso File.Exists(sZip) Then File.Delete(sZip)
 
