@@ -133,16 +133,20 @@ Public Class StepTests
     Public Sub EmailSendsTheIncomingFileAsAnAttachmentAndAMoveRemovesIt()
         Using t As New TempFolder, oServer As New TestServer("smtp")
             Dim m As New MapBuilder
-            Dim sFile As String = t.File("report.txt", "numbers")
-            m.Link(cBaseLink.eLinkType.MOVE, m.Add(Of cFileNode)(, , sFile),
-                   m.Add(Of cEmail)("Mail", Sub(e)
-                                                e.Server = "127.0.0.1"
-                                                e.Port = oServer.Port
-                                                e.From = "savvy@example.test"
-                                                e.To = "user@example.test"
-                                            End Sub))
+            Dim sFile As String = t.File("report.txt", "numbers"), sKept As String = t.File("kept.txt")
+            Dim oMail As Node = m.Add(Of cEmail)("Mail", Sub(e)
+                                                             e.Server = "127.0.0.1"
+                                                             e.Port = oServer.Port
+                                                             e.From = "savvy@example.test"
+                                                             e.To = "user@example.test"
+                                                         End Sub)
+            m.Link(cBaseLink.eLinkType.MOVE, m.Add(Of cFileNode)(, , sFile), oMail)
+            m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFileNode)(, , sKept), oMail)
             m.Run()
             Assert.EndsWith("ensSuccess", m.Log(1))
+            ' The sent mail no longer holds its attachment open.
+            Using New FileStream(sKept, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            End Using
             Dim sMail As String = oServer.WaitForOutput("report.txt")
             Assert.Contains("user@example.test", sMail)
             Assert.Contains("name=report.txt", sMail)

@@ -61,6 +61,7 @@ Public Class VelviTiaTests
         Assert.Equal(Palettes.PaletteManager.GetPalette("WarmEarth"), aDefault)
         Assert.NotEmpty(aDefault)
         Assert.All(Palettes.PaletteManager.GetPalette("WarmEarth", 100), Sub(c) Assert.Equal(100, c.A))
+        Assert.Equal(100, Palettes.PaletteManager.GetRandomColour(aDefault, 100).A)
     End Sub
 
     <Fact>

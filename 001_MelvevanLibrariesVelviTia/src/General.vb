@@ -62,6 +62,13 @@ Public Class General
         Finally
 
             Cursor.Current = Cursors.Default
+            ' The attachments are disposed as well, since Mono's MailMessage.Dispose leaves their
+            ' files open.
+            If Mail IsNot Nothing Then
+                Mail.Attachments.Dispose()
+                Mail.Dispose()
+            End If
+            MailClient.Dispose()
 
         End Try
 
@@ -82,8 +89,8 @@ Public Class General
     Public Shared Function ReduceTime(ByRef ts As TimeSpan) As String
         Dim strTime As String = ""
 
-        If ts.Hours > 0 Then
-            strTime &= Format(ts.Hours, "00") & "h "
+        If ts.TotalHours >= 1 Then
+            strTime &= Format(Int(ts.TotalHours), "00") & "h "
             strTime &= Format(ts.Minutes, "00") & "m "
             strTime &= Format(ts.Seconds, "00") & "s "
         ElseIf ts.Minutes > 0 Then

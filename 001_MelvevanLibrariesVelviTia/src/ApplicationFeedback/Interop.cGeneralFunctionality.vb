@@ -252,7 +252,7 @@ Public Class GenericDebug
     Private Shared m_sCompany As String
     Private Shared m_sEmail As String
     Private Shared m_EventLog As EventLog
-    Private Const DATE_FORMAT As String = "dd-MMM-yyy hh:mm:ss"
+    Private Const DATE_FORMAT As String = "dd-MMM-yyy HH:mm:ss"
     Private Shared m_bInited As Boolean
     ''' <summary>
     ''' Only the header write is guarded by m_bInited. Path, product and support address are worked
@@ -376,6 +376,7 @@ Public Class GenericDebug
                 .ErrorReport = GetExceptionMessageText(E, sExtraInformation)
                 ' ShowDialog blocks the calling thread until the user closes the form.
                 .ShowDialog()
+                .Dispose()
 
             End With
         End If

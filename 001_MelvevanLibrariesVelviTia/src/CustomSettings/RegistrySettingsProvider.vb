@@ -27,10 +27,12 @@ Namespace CustomSettings
         ''' <param name="propvals">Collection of current property values.</param>
         Public Overloads Overrides Sub SetPropertyValues(ByVal context As SettingsContext, ByVal propvals As SettingsPropertyValueCollection)
             For Each prop As SettingsPropertyValue In propvals
-                If Not IsNothing(prop.SerializedValue) Then
-                    ' Null values are skipped, so an earlier value under the same name stays in
-                    ' the registry unchanged.
-                    GetRegKey(prop.Property).SetValue(prop.Name, prop.SerializedValue)
+                ' Null values are skipped, so an earlier value under the same name stays in the
+                ' registry unchanged. Application-scoped settings are read-only and never written.
+                If Not IsNothing(prop.SerializedValue) AndAlso IsUserScoped(prop.Property) Then
+                    Using rk As RegistryKey = GetRegKey(prop.Property)
+                        rk.SetValue(prop.Name, prop.SerializedValue)
+                    End Using
                 End If
             Next
         End Sub
@@ -48,9 +50,12 @@ Namespace CustomSettings
             For Each prop As SettingsProperty In props
                 Dim spv As SettingsPropertyValue = New SettingsPropertyValue(prop)
                 spv.IsDirty = False
-                ' GetValue returns Nothing when the name is absent, so a property that was never
-                ' saved gets no serialized value.
-                spv.SerializedValue = GetRegKey(prop).GetValue(prop.Name)
+                ' GetValue returns Nothing when the name is absent, and GetRegKey returns Nothing
+                ' when the machine-wide key is absent, so a property that was never saved gets no
+                ' serialized value.
+                Using rk As RegistryKey = GetRegKey(prop)
+                    If Not IsNothing(rk) Then spv.SerializedValue = rk.GetValue(prop.Name)
+                End Using
                 svc.Add(spv)
             Next
 
@@ -71,12 +76,13 @@ Namespace CustomSettings
             If IsUserScoped(prop) Then
                 rk = Microsoft.Win32.Registry.CurrentUser
             Else
-                ' Writing under HKEY_LOCAL_MACHINE normally needs administrative rights, so saving
-                ' application-scoped settings can fail for an ordinary user.
+                ' Writing under HKEY_LOCAL_MACHINE normally needs administrative rights, so the
+                ' machine-wide key is only opened for reading, and is Nothing when it is absent.
                 rk = Microsoft.Win32.Registry.LocalMachine
+                Return rk.OpenSubKey(GetSubKeyPath())
             End If
             ' CreateSubKey opens the key if it exists and creates it otherwise, so even reading
-            ' creates the key.
+            ' creates the user's key.
             Return rk.CreateSubKey(GetSubKeyPath())
         End Function
 

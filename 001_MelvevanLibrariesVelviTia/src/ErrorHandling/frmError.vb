@@ -119,11 +119,12 @@ Friend Class frmError
             oMailString.Append("mailto:")
             oMailString.Append(m_sSupportEmail)
             oMailString.Append("?subject=")
-            oMailString.Append(sMailSubject)
+            oMailString.Append(Uri.EscapeDataString(sMailSubject))
             oMailString.Append("&body=")
-            ' Line breaks become %0A so they survive in the mailto body. If ErrorReport was never
-            ' set, sMailData is Nothing, Replace throws, and the Catch shows it as a Mail Error.
-            Dim sMailBody As String = sMailData.Replace(vbNewLine, "%0A")
+            ' Subject and body are percent-encoded, so line breaks, &, % and # survive in the
+            ' mailto link. If ErrorReport was never set, sMailData is Nothing, EscapeDataString
+            ' throws, and the Catch shows it as a Mail Error.
+            Dim sMailBody As String = Uri.EscapeDataString(sMailData)
             oMailString.Append(sMailBody)
 
             ExecuteFile(oMailString.ToString)

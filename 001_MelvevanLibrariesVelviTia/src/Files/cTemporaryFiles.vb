@@ -40,18 +40,21 @@ Namespace Files
         ' when you call CleanUp :
         ' If more files than the cache size (default is 10) are tracked, they are all deleted
         Public Sub CleanUp()
-            ' is the list larger than the cache size?
-            If m_lstStagingFilesCreated.Count > m_iCacheSize Then
-                For Each m_sTempFileName As String In m_lstStagingFilesCreated
-                    Try
-                        IO.File.Delete(m_sTempFileName)
-                    Catch ex As Exception
-                        ' if cleanup fails continue
-                    End Try
-                Next
-                ' any files locked due to being in use, will remain and be deleted as part of the temp files cleanup
-                m_lstStagingFilesCreated.Clear()
-            End If
+            ' the same lock as GetTempFileName, so no file is added while the list is walked
+            SyncLock m_lstStagingFilesCreated
+                ' is the list larger than the cache size?
+                If m_lstStagingFilesCreated.Count > m_iCacheSize Then
+                    For Each m_sTempFileName As String In m_lstStagingFilesCreated
+                        Try
+                            IO.File.Delete(m_sTempFileName)
+                        Catch ex As Exception
+                            ' if cleanup fails continue
+                        End Try
+                    Next
+                    ' any files locked due to being in use, will remain and be deleted as part of the temp files cleanup
+                    m_lstStagingFilesCreated.Clear()
+                End If
+            End SyncLock
         End Sub
 
         Public Function GetTempFileName() As String

@@ -23,13 +23,14 @@ Public Module mGLobals
         'Specify the Mail Server and user credentails if required.
         'RESULT : Sent ok or threw an exception
         Dim mailClient As System.Net.Mail.SmtpClient = New System.Net.Mail.SmtpClient
+        Dim M As System.Net.Mail.MailMessage = Nothing
         Try
             Dim Result As String
             ' This is set inside the Try so the Finally block always resets the cursor, even when
             ' building or sending the message throws.
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.AppStarting
             'Create the message
-            Dim M As New System.Net.Mail.MailMessage(strFromAddress, strToAddress)
+            M = New System.Net.Mail.MailMessage(strFromAddress, strToAddress)
             With M
                 'Add attachments
                 If Not sAttachments = "" Then
@@ -78,6 +79,13 @@ Public Module mGLobals
         Finally
             ' This resets to Default, not to whatever cursor was showing before the call.
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            ' The attachments are disposed as well, since Mono's MailMessage.Dispose leaves their
+            ' files open.
+            If M IsNot Nothing Then
+                M.Attachments.Dispose()
+                M.Dispose()
+            End If
+            mailClient.Dispose()
         End Try
     End Function
 #End Region
@@ -99,14 +107,14 @@ Public Module mGLobals
     End Function
 
     ''' <summary>
-    ''' Only the Hours, Minutes and Seconds components are read; TimeSpan.Days is not. Each part is
+    ''' Whole hours count the days too, so 25 hours gives "25h 00m 00s ". Each part is at least
     ''' two digits followed by a space, so 90 seconds gives "01m 30s " with a trailing space.
     ''' </summary>
     Function ReduceTime(ByRef ts As TimeSpan) As String
         ReduceTime = ""
-        ' Once Hours is nonzero, zero minutes are still shown: 1h 0m 5s gives "01h 00m 05s ".
-        If ts.Hours > 0 Then
-            ReduceTime &= Format(ts.Hours, "00") & "h "
+        ' Once there is an hour, zero minutes are still shown: 1h 0m 5s gives "01h 00m 05s ".
+        If ts.TotalHours >= 1 Then
+            ReduceTime &= Format(Int(ts.TotalHours), "00") & "h "
             ReduceTime &= Format(ts.Minutes, "00") & "m "
             ReduceTime &= Format(ts.Seconds, "00") & "s "
         ElseIf ts.Minutes > 0 Then

@@ -2,6 +2,9 @@ Namespace Palettes
 
     Public Class PaletteManager
 
+        ' One generator for every call, so colours asked for in quick succession differ.
+        Private Shared m_oRandom As New Random
+
         Public Shared Function GetPalettes() As String()
             Dim arPaletteNames As New ArrayList
             Dim oXml As New Xml.XmlDocument
@@ -53,7 +56,7 @@ Namespace Palettes
         End Function
 
         Public Shared Function GetRandomColour(ByVal iAlpha As Integer) As Color
-            Dim r As New Random
+            Dim r As Random = m_oRandom
             Return Color.FromArgb(iAlpha, CInt(r.Next(256)), CInt(r.Next(256)), CInt(r.Next(256)))
         End Function
         Public Shared Function GetRandomColour(ByVal sPaletteName As String) As Color
@@ -64,12 +67,12 @@ Namespace Palettes
         End Function
 
         Public Shared Function GetRandomColour(ByVal aPalette() As Color) As Color
-            Dim r As New Random
+            Dim r As Random = m_oRandom
             Return aPalette(CInt(r.Next(aPalette.Length)))
         End Function
         Public Shared Function GetRandomColour(ByVal aPalette() As Color, ByVal Alpha As Integer) As Color
-            Dim r As New Random
-            Return aPalette(CInt(r.Next(aPalette.Length)))
+            Dim r As Random = m_oRandom
+            Return Color.FromArgb(Alpha, aPalette(CInt(r.Next(aPalette.Length))))
         End Function
     End Class
 

@@ -1,6 +1,9 @@
 Namespace ShellFolder
 Public Class Info
 
+    ' Frees an icon handle that the shell created.
+    Private Declare Auto Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
     Public Shared Function GetIcon(ByVal sFullName As String, Optional ByVal GetOpenIcon As Boolean = False, Optional ByVal GetSelectedIcon As Boolean = False, Optional ByVal GetLinkIcon As Boolean = False, Optional ByVal GetBigIcon As Boolean = False) As Drawing.Icon
 
         Dim dwAttr, uFlags As Integer
@@ -14,15 +17,17 @@ Public Class Info
 
         If GetSelectedIcon Then uFlags = uFlags Or &H10000
         If GetOpenIcon = True Then uFlags = uFlags Or &H2
-        If GetOpenIcon = True Then uFlags = uFlags Or &H8000
+        If GetLinkIcon = True Then uFlags = uFlags Or &H8000
         ' Small needs &H1 (SHGFI_SMALLICON); large needs no bit, since SHGFI_LARGEICON is zero.
         If GetBigIcon = True Then uFlags = uFlags Or &H0 Else uFlags = uFlags Or &H1
 
         ShellDll.SHGetFileInfo(sFullName, dwAttr, shfi, ShellDll.cbFileInfo, uFlags)
 
-        ' A failed lookup leaves hIcon zero, so the caller gets Nothing.
+        ' A failed lookup leaves hIcon zero, so the caller gets Nothing. The caller gets a copy
+        ' that owns its own handle, and the shell's handle is destroyed.
         If Not shfi.hIcon = IntPtr.Zero Then
-            Ico = System.Drawing.Icon.FromHandle(shfi.hIcon)
+            Ico = CType(System.Drawing.Icon.FromHandle(shfi.hIcon).Clone, System.Drawing.Icon)
+            DestroyIcon(shfi.hIcon)
         End If
 
         Return Ico
@@ -45,7 +50,7 @@ Public Class Info
 
         If GetSelectedIcon Then uFlags = uFlags Or &H10000
         If GetOpenIcon = True Then uFlags = uFlags Or &H2
-        If GetOpenIcon = True Then uFlags = uFlags Or &H8000
+        If GetLinkIcon = True Then uFlags = uFlags Or &H8000
 
         shfi = New ShellDll.SHFILEINFO
 
@@ -53,6 +58,8 @@ Public Class Info
         ' &H1 always selects the small list. If the call fails, iIcon stays 0, which is also a
         ' valid index.
         ShellDll.SHGetFileInfo(sFullName, Nothing, shfi, ShellDll.cbFileInfo, uFlags Or &H1)
+        ' Only the index is wanted; the icon handle that &H100 makes the shell create is freed.
+        If Not shfi.hIcon = IntPtr.Zero Then DestroyIcon(shfi.hIcon)
         Return shfi.iIcon
 
     End Function
