@@ -40,7 +40,14 @@ Public Class EngineTests
             Dim sMoved As String = t.Child("out/renamed.txt")
             m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFileNode)(, , sCopySrc), m.Add(Of cFolderNode)(, , t.Child("copies")))
             m.Link(cBaseLink.eLinkType.MOVE, m.Add(Of cFileNode)(, , sMoveSrc), m.Add(Of cFileNode)(, , sMoved))
-            m.Run()
+            Dim sLocked As String = t.File("in/locked.txt")
+            m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFileNode)(, , sLocked), m.Add(Of cFolderNode)("Locked", , t.Child("held")))
+            Using New FileStream(sLocked, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+                m.Run()
+            End Using
+            ' A file held open that the shadow copy cannot copy either fails its step.
+            Assert.DoesNotContain(m.Log, Function(s) s.StartsWith("Locked|") AndAlso s.EndsWith("ensSuccess"))
+            Assert.EndsWith("ensFailure", m.Log.Last(Function(s) s.StartsWith("Locked|")))
             Assert.Equal("c", File.ReadAllText(t.Child("copies/copy.txt")))
             Assert.True(File.Exists(sCopySrc))
             Assert.Equal("m", File.ReadAllText(sMoved))
@@ -58,6 +65,13 @@ Public Class EngineTests
             Assert.True(File.Exists(t.Child("copy/a.txt")))
             Assert.True(File.Exists(t.Child("copy/sub/b.txt")))
             Assert.False(File.Exists(t.Child("copy/sub/c.log")))
+
+            ' A source folder named with a trailing separator is copied, not emptied.
+            Dim m2 As New MapBuilder
+            m2.Link(cBaseLink.eLinkType.COPY, m2.Add(Of cFolderNode)(, , t.Child("tree") & "/"), m2.Add(Of cFolderNode)(, , t.Child("copy2")))
+            m2.Run()
+            Assert.Equal("content", File.ReadAllText(t.Child("tree/a.txt")))
+            Assert.True(File.Exists(t.Child("copy2/sub/b.txt")))
         End Using
     End Sub
 

@@ -16,6 +16,7 @@ Public Class PersistenceTests
             For Each oType As Type In StepTypes
                 lstNodes.Add(m.Manager.AddGenericNode(oType, 0, 0))
             Next
+            CType(lstNodes(1).Tag, cFileNode).FileName = "C:\PROGRA~1\app.log"
             CType(lstNodes(2).Tag, cFolderNode).Filter = "*.log"
             CType(lstNodes(12).Tag, cFileSystemEvent).TimeOut = 1234
             CType(lstNodes(17).Tag, cVariable).Name = "Kept"
@@ -36,6 +37,7 @@ Public Class PersistenceTests
             Assert.Equal(sFile, oPersistence.FileName)
             Dim lstLoaded As List(Of Node) = oLoaded.Nodes.ToList()
             Assert.Equal(StepTypes, lstLoaded.Select(Function(n) n.Tag.GetType()).ToArray())
+            Assert.Equal("C:\PROGRA~1\app.log", CType(lstLoaded(1).Tag, cFileNode).FileName)
             Assert.Equal("*.log", CType(lstLoaded(2).Tag, cFolderNode).Filter)
             Assert.Equal(1234, CType(lstLoaded(12).Tag, cFileSystemEvent).TimeOut)
             Assert.Equal("Kept", CType(lstLoaded(17).Tag, cVariable).Name)

@@ -75,14 +75,15 @@ Public Class StepTests
                                                                 f.UserName = "anonymous"
                                                                 f.Password = "test"
                                                                 f.DefaultPath = "/up"
+                                                                f.KeepSourceFolderName = True
                                                             End Sub)
-            m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFileNode)(, , t.File("one.txt", "1")), oFtp)
             t.File("tree/a.txt", "a") : t.File("tree/sub/b.txt", "b")
             m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFolderNode)(, , t.Child("tree")), oFtp)
+            m.Link(cBaseLink.eLinkType.COPY, m.Add(Of cFileNode)(, , t.File("one.txt", "1")), oFtp)
             m.Run()
             Assert.Equal("1", File.ReadAllText(Path.Combine(oServer.Root, "up/one.txt")))
-            Assert.Equal("a", File.ReadAllText(Path.Combine(oServer.Root, "up/a.txt")))
-            Assert.Equal("b", File.ReadAllText(Path.Combine(oServer.Root, "up/sub/b.txt")))
+            Assert.Equal("a", File.ReadAllText(Path.Combine(oServer.Root, "up/tree/a.txt")))
+            Assert.Equal("b", File.ReadAllText(Path.Combine(oServer.Root, "up/tree/sub/b.txt")))
         End Using
     End Sub
 

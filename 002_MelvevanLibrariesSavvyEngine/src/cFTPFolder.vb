@@ -28,7 +28,9 @@ Public Class cFTPFolder
 
             If IO.File.Exists(objOp.Path) Then
 
-                ' Root is the file's own folder, so the file lands directly in DefaultPath.
+                ' Root is the file's own folder, so the file lands directly in DefaultPath, whatever
+                ' an earlier folder upload of this node set.
+                m_bSrcIsFolder = False
                 OperateOnFile(objOp.Path, objOp.Move)
                 oOutput = objOp.Path
                 SetTaskSuccess(objOp.Path)

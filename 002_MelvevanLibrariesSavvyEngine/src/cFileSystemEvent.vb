@@ -33,6 +33,7 @@ Public Class cFileSystemEvent
         ' Blocks the calling thread. TimeOut is in milliseconds, so the default 10000 is 10 s, and
         ' -1 waits indefinitely.
         Dim result As WaitForChangedResult = fsw.WaitForChanged(m_eChangeType, m_iTimeOut)
+        fsw.Dispose()
 
         If result.TimedOut Then
             SetTaskError("Time Out")

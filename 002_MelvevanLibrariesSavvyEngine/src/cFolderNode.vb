@@ -158,6 +158,8 @@ Public Class cFolderNode
                             End If
                         Catch ex As Exception
                             SetTaskStatus(eNodeStatus.ensFailure, ex.Message)
+                            ' Nothing was copied, so the step fails.
+                            Throw
                         End Try
                     End Using
                 Else
@@ -191,9 +193,9 @@ Public Class cFolderNode
 
             Dim fiSrc As New FileInfo(sFile)
             ' Maps the source folder onto the destination by swapping the root prefix. For
-            ' example, root "C:\src", dest "D:\out" and file "C:\src\a\b.txt" give
+            ' example, root "C:\src" (or "C:\src\"), dest "D:\out" and file "C:\src\a\b.txt" give
             ' "D:\out\a\b.txt".
-            Dim sFileName As String = fiSrc.DirectoryName.Replace(sRoot, sDestPath) & "\" & fiSrc.Name
+            Dim sFileName As String = fiSrc.DirectoryName.Replace(sRoot.TrimEnd("\"c, "/"c), sDestPath) & "\" & fiSrc.Name
 
 
             If (m_bOverwriteExisting) AndAlso (IO.File.Exists(sFileName)) Then

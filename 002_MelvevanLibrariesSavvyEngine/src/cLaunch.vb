@@ -129,6 +129,7 @@ Public Class cLaunch
         Else
             SetTaskSuccess(sParams, "")
         End If
+        oProcess.Dispose()
 
     End Sub
 #End Region

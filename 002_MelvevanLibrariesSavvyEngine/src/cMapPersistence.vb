@@ -34,7 +34,6 @@ Public Class cMapPersistence
 
 #Region "Public Methods"
     Public Function LoadMap(ByVal sFileName As String) As Boolean
-        Dim oStream As XmlTextReader
         Dim oItem As Item
         Dim sParts() As String
 
@@ -43,17 +42,19 @@ Public Class cMapPersistence
 
             m_sFileName = sFileName
             m_oFlow.Items.Clear()
-            oStream = New XmlTextReader(sFileName)
-            ' Without a resolver, the reader does not fetch external DTDs or entities named in the
-            ' file.
-            oStream.XmlResolver = Nothing
-            XMLToFlow(oStream, m_oFlow)
-            oStream.Close()
+            ' Using closes the file even when reading it fails.
+            Using oStream As New XmlTextReader(sFileName)
+                ' Without a resolver, the reader does not fetch external DTDs or entities named in
+                ' the file.
+                oStream.XmlResolver = Nothing
+                XMLToFlow(oStream, m_oFlow)
+            End Using
             For Each oItem In m_oFlow.Items
                 If oItem.Url <> "" Then
                     ' Url holds the type name and the serialized Tag, separated by '~' as SaveMap
-                    ' writes them. Part 0 is the type and part 1 is the XML.
-                    sParts = oItem.Url.Split("~".ToCharArray)
+                    ' writes them. Part 0 is the type and part 1 is the XML, which may itself
+                    ' hold '~', so only the first one splits.
+                    sParts = oItem.Url.Split("~".ToCharArray, 2)
                     oItem.Tag = DeserializeObject(sParts(1), sParts(0))
                     ' Cleared so the carrier text does not remain on the loaded item.
                     oItem.Url = ""
@@ -67,14 +68,12 @@ Public Class cMapPersistence
                     End If
                 End If
             Next
+            Return True
         End If
     End Function
     Public Function SaveMap(ByVal sFileName As String) As Boolean
-        Dim oStream As XmlTextWriter
         Dim oItem As Item
 
-        ' An existing file with this name is overwritten.
-        oStream = New XmlTextWriter(sFileName, System.Text.Encoding.UTF8)
         For Each oItem In m_oFlow.Items
             If IsNothing(oItem.Tag) = False Then
                 ' Packs the Tag as "FullName~xml" so that the diagram writer stores it. Url is
@@ -85,8 +84,11 @@ Public Class cMapPersistence
 
         m_sFileName = sFileName
 
-        FlowToXML(oStream, m_oFlow)
-        oStream.Close()
+        ' An existing file with this name is overwritten. Using closes the file even when
+        ' writing it fails.
+        Using oStream As New XmlTextWriter(sFileName, System.Text.Encoding.UTF8)
+            FlowToXML(oStream, m_oFlow)
+        End Using
         For Each oItem In m_oFlow.Items
             oItem.Url = ""
         Next
