@@ -170,6 +170,14 @@ Public Class MainWindowTests
         Assert.NotSame(oFolder.Tag, oClone.Tag)
         Assert.Equal("*.doc", CType(oClone.Tag, cFolderNode).Filter)
         Assert.True(oClone.Selected)
+
+        ' Two selected steps give one clone each, and the clones become the selection.
+        Dim oFile As Node = AddStep(Of cFileNode)()
+        SelectItems(oFolder, oFile)
+        m_oWindow.tsbClone.PerformClick()
+        Dim aClones() As Node = m_oWindow.flow.Nodes.Skip(3).ToArray()
+        Assert.Equal({GetType(cFolderNode), GetType(cFileNode)}, aClones.Select(Function(n) n.Tag.GetType()))
+        Assert.Equal(aClones, m_oWindow.flow.SelectedItems.Cast(Of Node))
     End Sub
 
     <Fact>
@@ -177,7 +185,7 @@ Public Class MainWindowTests
         Dim sMap As String = m_oTemp.Child("round.fsm")
         AddStep(Of cTimerEvent)()
         mGlobals.g_oMapPersistence.FileName = sMap
-        m_oWindow.tsbSave.PerformClick()
+        m_oWindow.ToolStripMenuItem1.PerformClick()
         Assert.EndsWith("[" & sMap & "]", m_oWindow.Text)
         m_oWindow.tsbNew.PerformClick()
         Assert.Empty(m_oWindow.flow.Items)

@@ -22,12 +22,13 @@ Public Class cIcon
    End Structure
    'The API call we will use.
    Private Declare Auto Function SHGetFileInfo Lib "shell32.dll" (ByVal pszPath As String, ByVal dwFileAttributes As Integer, ByRef psfi As SHFILEINFO, ByVal cbFileInfo As Integer, ByVal uFlags As Integer) As IntPtr
+   Private Declare Auto Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
 
    Private nIndex As Integer = 0
 
    ''' <summary>
-   ''' Only SHGFI_ICON is passed, so the shell returns its default large icon, which is wrapped with
-   ''' Icon.FromHandle.
+   ''' Only SHGFI_ICON is passed, so the shell returns its default large icon. The caller gets a copy
+   ''' that owns its own handle, and the shell's handle is destroyed. A failed lookup gives Nothing.
    ''' </summary>
    Public Shared Function GetIconFromFile(ByVal sFile As String) As Drawing.Icon
       '' Create an object of structure 
@@ -39,8 +40,10 @@ Public Class cIcon
       fileInfo = New SHFILEINFO
       '' Make a call to function SHGetFileInfo 
       nRet = SHGetFileInfo(sFile, 0, fileInfo, Runtime.InteropServices.Marshal.SizeOf(fileInfo), SHGFI_ICON)
+      If nRet = IntPtr.Zero Then Return Nothing
       '' From the structure SHFILEINFO collect the Icon 
-      nResult = Drawing.Icon.FromHandle(fileInfo.hIcon)
+      nResult = CType(Drawing.Icon.FromHandle(fileInfo.hIcon).Clone, Drawing.Icon)
+      DestroyIcon(fileInfo.hIcon)
       Return nResult
    End Function
 End Class

@@ -305,7 +305,7 @@ Partial Public Class frmMain
             flow.Images.Add(oImg)
         Next
 
-        sFile = "Commandline Is : " + My.Application.CommandLineArgs.ToString
+        sFile = "Commandline Is : " + String.Join(" ", My.Application.CommandLineArgs)
 
         Call GenericDebug.DebugMessage(sFile)
         If My.Application.CommandLineArgs.Count = 0 Then
@@ -544,7 +544,9 @@ Partial Public Class frmMain
         If Not tsbClone.Enabled Then Exit Sub
         For X As Integer = 0 To flow.SelectedItems.Count - 1
             If TypeOf flow.SelectedItems.Item(X) Is Lassalle.Flow.Node Then
+                ' CloneNode clones every selected node once, then selects the clones.
                 CloneNode(CType(flow.SelectedItems.Item(X), Lassalle.Flow.Node))
+                Exit For
             End If
         Next
     End Sub
@@ -558,6 +560,7 @@ Partial Public Class frmMain
 
         For X As Integer = 0 To flow.SelectedItems.Count - 1
             If TypeOf flow.SelectedItems.Item(X) Is Lassalle.Flow.Node Then
+                oNode = CType(flow.SelectedItems.Item(X), Lassalle.Flow.Node)
                 oNew = CType(oNode.Clone, Lassalle.Flow.Node)
 
                 ' The task object is cloned as well, so the copy gets its own cBaseNode, separate
@@ -689,6 +692,8 @@ Partial Public Class frmMain
 
     Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
         'old sub named deprecated to stop method event conflict
+        ' With no map running there is nothing to wait for, and only the save runs.
+        If IsNothing(m_oMapProc) Then Exit Sub
         Cursor.Current = Cursors.WaitCursor
         tsLabel.Text = "Please Wait for the current task to Complete..."
         Application.DoEvents()
@@ -718,6 +723,7 @@ Partial Public Class frmMain
     Private Sub AboutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutToolStripMenuItem.Click
         Dim oAbout As New frmAbout
         oAbout.ShowDialog()
+        oAbout.Dispose()
     End Sub
 
 
