@@ -124,8 +124,7 @@ Friend Class frmError
             ' Subject and body are percent-encoded, so line breaks, &, % and # survive in the
             ' mailto link. If ErrorReport was never set, sMailData is Nothing, EscapeDataString
             ' throws, and the Catch shows it as a Mail Error.
-            Dim sMailBody As String = Uri.EscapeDataString(sMailData)
-            oMailString.Append(sMailBody)
+            oMailString.Append(Uri.EscapeDataString(sMailData))
 
             ExecuteFile(oMailString.ToString)
 

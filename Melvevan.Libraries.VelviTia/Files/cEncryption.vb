@@ -93,19 +93,19 @@ Namespace Files
             Dim strResult As String = ""
             Dim fsInput, fsOutput As FileStream
 
-            Dim ICryptoTransform As System.Security.Cryptography.ICryptoTransform
+            Dim oCryptoTransform As System.Security.Cryptography.ICryptoTransform
             Dim lFileLen, iSoFar As Long
             lFileLen = 0
             iSoFar = 0
-            ICryptoTransform = Nothing
+            oCryptoTransform = Nothing
 
             Try
 
-                ' Get the explant Input File
+                ' Get the Input File
                 fsInput = New FileStream(strInputFile, FileMode.Open, FileAccess.Read)
                 Using fsInput
 
-                    ' Get the explant File Length and if Output File exists delete it
+                    ' Get the File Length and if Output File exists delete it
                     lFileLen = fsInput.Length
                     If File.Exists(strOutputFile) Then
                         File.Delete(strOutputFile)
@@ -119,16 +119,16 @@ Namespace Files
 
                         Select Case Direction
                             Case CryptoAction.ActionEncrypt
-                                ICryptoTransform = RMCrypto.CreateEncryptor(bytKey, bytIV)
+                                oCryptoTransform = RMCrypto.CreateEncryptor(bytKey, bytIV)
                                 strResult = "Encryption Complete"
                             Case CryptoAction.ActionDecrypt
-                                ICryptoTransform = RMCrypto.CreateDecryptor(bytKey, bytIV)
+                                oCryptoTransform = RMCrypto.CreateDecryptor(bytKey, bytIV)
                                 strResult = "Decryption Complete"
                         End Select
                         ' Start a crypto stream on top of our already open file 
                         ' share handle. We will encrypt the designated file as 
                         ' it is written to disk.
-                        Dim csCryptoStream As New System.Security.Cryptography.CryptoStream(fsOutput, ICryptoTransform, System.Security.Cryptography.CryptoStreamMode.Write)
+                        Dim csCryptoStream As New System.Security.Cryptography.CryptoStream(fsOutput, oCryptoTransform, System.Security.Cryptography.CryptoStreamMode.Write)
 
                         Using csCryptoStream
                             ' Read in each 4096 byte chunk of the file, passing the block to the proper function.

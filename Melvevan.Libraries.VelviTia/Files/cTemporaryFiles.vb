@@ -44,9 +44,9 @@ Namespace Files
             SyncLock m_lstStagingFilesCreated
                 ' is the list larger than the cache size?
                 If m_lstStagingFilesCreated.Count > m_iCacheSize Then
-                    For Each m_sTempFileName As String In m_lstStagingFilesCreated
+                    For Each sTempFileName As String In m_lstStagingFilesCreated
                         Try
-                            IO.File.Delete(m_sTempFileName)
+                            IO.File.Delete(sTempFileName)
                         Catch ex As Exception
                             ' if cleanup fails continue
                         End Try

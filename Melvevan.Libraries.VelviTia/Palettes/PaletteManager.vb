@@ -56,8 +56,7 @@ Namespace Palettes
         End Function
 
         Public Shared Function GetRandomColour(ByVal iAlpha As Integer) As Color
-            Dim r As Random = m_oRandom
-            Return Color.FromArgb(iAlpha, CInt(r.Next(256)), CInt(r.Next(256)), CInt(r.Next(256)))
+            Return Color.FromArgb(iAlpha, m_oRandom.Next(256), m_oRandom.Next(256), m_oRandom.Next(256))
         End Function
         Public Shared Function GetRandomColour(ByVal sPaletteName As String) As Color
             Return GetRandomColour(GetPalette(sPaletteName))
@@ -67,12 +66,10 @@ Namespace Palettes
         End Function
 
         Public Shared Function GetRandomColour(ByVal aPalette() As Color) As Color
-            Dim r As Random = m_oRandom
-            Return aPalette(CInt(r.Next(aPalette.Length)))
+            Return aPalette(m_oRandom.Next(aPalette.Length))
         End Function
         Public Shared Function GetRandomColour(ByVal aPalette() As Color, ByVal Alpha As Integer) As Color
-            Dim r As Random = m_oRandom
-            Return Color.FromArgb(Alpha, aPalette(CInt(r.Next(aPalette.Length))))
+            Return Color.FromArgb(Alpha, aPalette(m_oRandom.Next(aPalette.Length)))
         End Function
     End Class
 
