@@ -37,7 +37,7 @@ Public Class cFTPFolder
 
             ElseIf IO.Directory.Exists(objOp.Path) Then
 
-                '   NOTE: Recursive operation is only allowed if iInput is a FOLDER
+                '   NOTE: Recursive operation is only allowed if oInput is a FOLDER
                 m_bSrcIsFolder = True
                 ' The source folder is the root, so each file keeps its path relative to it on the
                 ' server.

@@ -77,7 +77,7 @@ Public Class cFolderNode
 
             ElseIf IO.Directory.Exists(clsFile.Path) Then
 
-                '   NOTE: Recursive operation is only allowed if iInput is a FOLDER
+                '   NOTE: Recursive operation is only allowed if oInput is a FOLDER
                 OperateOnFiles(sDest, sSrc, Filter, clsFile.Move, clsFile.Path)
                 ' The source folder is passed as both start path and root, so its tree is mirrored
                 ' under sDest.

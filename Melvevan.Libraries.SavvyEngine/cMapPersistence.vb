@@ -111,15 +111,13 @@ Public Class cMapPersistence
         Return sStr
     End Function
     Private Function DeserializeObject(ByVal sStr As String, ByVal sType As String) As Object
-        Dim oObj As Object = Nothing
         Dim oType As Type = Type.GetType(sType)
         ' Unknown names, generic types and types outside this library's assembly throw instead of
         ' being deserialized.
         If IsNothing(oType) = True OrElse oType.Assembly IsNot GetType(cBaseNode).Assembly OrElse oType.IsGenericType = True Then
             Throw New InvalidDataException("Unsupported item type : " & sType)
         End If
-        oObj = DeserializeObject(sStr, oType)
-        Return oObj
+        Return DeserializeObject(sStr, oType)
     End Function
     Private Function DeserializeObject(ByVal sStr As String, ByVal oType As Type) As Object
         Dim oStream As StringReader = New StringReader(sStr)

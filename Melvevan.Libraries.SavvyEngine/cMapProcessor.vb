@@ -12,7 +12,7 @@ Public Class cMapProcessor
     Public Event StartNode(ByVal oNode As Lassalle.Flow.Node)
     Public Event EndNode(ByVal oNode As Lassalle.Flow.Node)
     Public Event StartLink(ByVal oLink As Lassalle.Flow.Link)
-    Public Event EndLink(ByVal oNode As Lassalle.Flow.Link)
+    Public Event EndLink(ByVal oLink As Lassalle.Flow.Link)
     Public Event Debug(ByVal oFlowNode As Lassalle.Flow.Node, ByVal oNode As cBaseNode, ByVal oInput As Object, ByVal oOutput As Object)
 #End Region
 
@@ -120,18 +120,18 @@ Public Class cMapProcessor
     ''' skips.
     ''' </summary>
     Private Function LinkShouldBeSkipped(ByVal oLink As cBaseLink, ByVal bAllNodeInLinksAreProcessed As Boolean) As Boolean
-        Dim bPrcLink As Boolean = False
+        Dim bSkipLink As Boolean = False
 
         If oLink.WaitsForNodeInLinks = True Then
-            bPrcLink = bAllNodeInLinksAreProcessed = False
+            bSkipLink = bAllNodeInLinksAreProcessed = False
         End If
 
-        If bPrcLink = False Then
-            bPrcLink = oLink.Disabled = True OrElse _
+        If bSkipLink = False Then
+            bSkipLink = oLink.Disabled = True OrElse _
             (oLink.MaxProcessingCount <> -1 AndAlso oLink.MaxProcessingCount < oLink.ProcessingCount + 1)
         End If
 
-        Return bPrcLink
+        Return bSkipLink
     End Function
     ''' <summary>
     ''' Runs one node, then recurses depth-first into each qualifying out link with the node's
@@ -182,7 +182,7 @@ Public Class cMapProcessor
             ' A root with no in links gives 0 = 0, so the result is True.
             bAllNodeInLinksAreProcessed = (iProcessedInLinks = oNode.InLinks.Count)
 
-            'Jump to each Node in the Link if the Queriy is successful
+            'Jump to each Node in the Link if the Query is successful
             lstSortedLinks = SortOutLinks(oNode.OutLinks)
             For Each oChainLink In lstSortedLinks
                 If m_bAbort Then Exit For
