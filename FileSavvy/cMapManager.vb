@@ -1,6 +1,5 @@
 Option Explicit On
 
-Imports FileSavvy.Melvevan.Libraries.SavvyEngine
 
 ''' <summary>
 ''' Keeps each diagram item in step with the step or link object held in its Tag.
@@ -31,9 +30,9 @@ Public Class cMapManager
       Return oNode.Tag.GetType
    End Function
 
-   Public Function GetBaseNode(ByVal oNOde As Lassalle.Flow.Node) As cBaseNode
+   Public Function GetBaseNode(ByVal oNode As Lassalle.Flow.Node) As cBaseNode
       Dim oBaseNode As cBaseNode = Nothing
-      If Not IsNothing(oNOde) Then oBaseNode = oNOde.Tag
+      If Not IsNothing(oNode) Then oBaseNode = oNode.Tag
       Return oBaseNode
    End Function
    Public Sub ResetAllNodeStyles()
@@ -160,19 +159,19 @@ Public Class cMapManager
       Me.SetLinkAppearance(oLink, oBaseLink)
    End Sub
 
-   Public Function AddGenericLink(ByVal eType As cBaseLink.eLinkType, ByVal oSrcNode As Lassalle.Flow.Node, ByVal oDestNOde As Lassalle.Flow.Node) As Lassalle.Flow.Link
+   Public Function AddGenericLink(ByVal eType As cBaseLink.eLinkType, ByVal oSrcNode As Lassalle.Flow.Node, ByVal oDestNode As Lassalle.Flow.Node) As Lassalle.Flow.Link
       Dim lnk As New Lassalle.Flow.Link(m_oFlow.DefLinkProp)
 
       ' The Tag is set first so SetLinkType reuses this object instead of creating its own.
       lnk.Tag = New cBaseLink
       Me.SetLinkType(lnk, eType)
 
-      m_oFlow.AddLink(lnk, oSrcNode, oDestNOde)
+      m_oFlow.AddLink(lnk, oSrcNode, oDestNode)
 
       ' Adding a link changes link counts, so both ends are restyled to refresh their start and
       ' end borders.
       Me.SetNodeAppearance(oSrcNode)
-      Me.SetNodeAppearance(oDestNOde)
+      Me.SetNodeAppearance(oDestNode)
       Return lnk
    End Function
 

@@ -14,7 +14,7 @@ Partial Class frmMain
     Friend WithEvents tsbTrash As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsMain As System.Windows.Forms.ToolStrip
     Friend WithEvents tsbExecute As System.Windows.Forms.ToolStripButton
-    Friend WithEvents tbsDelete As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbDelete As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbEmail As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbNew As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbOpen As System.Windows.Forms.ToolStripButton
@@ -38,19 +38,19 @@ Partial Class frmMain
     Friend WithEvents mnuMain As System.Windows.Forms.MenuStrip
     Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuSaveAs As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents EditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuClone As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsbTimer As System.Windows.Forms.ToolStripButton
     Friend WithEvents mnuOpen As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuPrintSetup As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuPrint As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents mnuPrintPreview As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsbQuestion As System.Windows.Forms.ToolStripButton
-    Friend WithEvents tbsAlert As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbAlert As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbInput As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbStartPoint As System.Windows.Forms.ToolStripButton
     Private components As System.ComponentModel.IContainer
@@ -80,7 +80,7 @@ Partial Class frmMain
         Me.tsbTrash = New System.Windows.Forms.ToolStripButton()
         Me.tsMain = New System.Windows.Forms.ToolStrip()
         Me.tsbExecute = New System.Windows.Forms.ToolStripButton()
-        Me.tbsDelete = New System.Windows.Forms.ToolStripButton()
+        Me.tsbDelete = New System.Windows.Forms.ToolStripButton()
         Me.tsbEmail = New System.Windows.Forms.ToolStripButton()
         Me.tsbNew = New System.Windows.Forms.ToolStripButton()
         Me.tsbOpen = New System.Windows.Forms.ToolStripButton()
@@ -104,22 +104,22 @@ Partial Class frmMain
         Me.mnuMain = New System.Windows.Forms.MenuStrip()
         Me.FileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.mnuSaveAs = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator6 = New System.Windows.Forms.ToolStripSeparator()
         Me.EditToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuClone = New System.Windows.Forms.ToolStripMenuItem()
         Me.tsbTimer = New System.Windows.Forms.ToolStripButton()
         Me.mnuOpen = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.ToolStripSeparator15 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuPrintSetup = New System.Windows.Forms.ToolStripMenuItem()
         Me.mnuPrint = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator7 = New System.Windows.Forms.ToolStripSeparator()
         Me.mnuPrintPreview = New System.Windows.Forms.ToolStripMenuItem()
         Me.tsbQuestion = New System.Windows.Forms.ToolStripButton()
-        Me.tbsAlert = New System.Windows.Forms.ToolStripButton()
+        Me.tsbAlert = New System.Windows.Forms.ToolStripButton()
         Me.tsbInput = New System.Windows.Forms.ToolStripButton()
         Me.tsbStartPoint = New System.Windows.Forms.ToolStripButton()
-        Me.tbsDriveAdded = New System.Windows.Forms.ToolStripButton()
+        Me.tsbDriveAdded = New System.Windows.Forms.ToolStripButton()
         Me.tsbStop = New System.Windows.Forms.ToolStripButton()
         Me.mnuNew = New System.Windows.Forms.ToolStripMenuItem()
         Me.tmrFlasher = New System.Windows.Forms.Timer(Me.components)
@@ -175,7 +175,7 @@ Partial Class frmMain
         '
         Me.mnuMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FileToolStripMenuItem, Me.EditToolStripMenuItem, Me.HelpToolStripMenuItem})
         Me.mnuMain.Name = "mnuMain"
-        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuNew, Me.mnuOpen, Me.SaveToolStripMenuItem, Me.ToolStripMenuItem2, Me.ToolStripMenuItem1, Me.mnuPrintSetup, Me.mnuPrintPreview, Me.mnuPrint, Me.ToolStripSeparator6, Me.ExitToolStripMenuItem})
+        Me.FileToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuNew, Me.mnuOpen, Me.SaveToolStripMenuItem, Me.mnuSaveAs, Me.ToolStripSeparator15, Me.mnuPrintSetup, Me.mnuPrintPreview, Me.mnuPrint, Me.ToolStripSeparator6, Me.ExitToolStripMenuItem})
         Me.FileToolStripMenuItem.Name = "FileToolStripMenuItem"
         Me.FileToolStripMenuItem.Text = "&File"
         Me.mnuNew.Name = "mnuNew"
@@ -184,8 +184,8 @@ Partial Class frmMain
         Me.mnuOpen.Text = "&Open..."
         Me.SaveToolStripMenuItem.Name = "SaveToolStripMenuItem"
         Me.SaveToolStripMenuItem.Text = "&Save"
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.Text = "Save &As..."
+        Me.mnuSaveAs.Name = "mnuSaveAs"
+        Me.mnuSaveAs.Text = "Save &As..."
         Me.mnuPrintSetup.Name = "mnuPrintSetup"
         Me.mnuPrintSetup.Text = "Page Set&up..."
         Me.mnuPrintPreview.Name = "mnuPrintPreview"
@@ -209,7 +209,7 @@ Partial Class frmMain
         '
         'tsMain
         '
-        Me.tsMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbNew, Me.tsbOpen, Me.tsbSave, Me.tsbPrint, Me.toolStripSeparator, Me.tsbExecute, Me.tsbStop, Me.ToolStripSeparator1, Me.tbsDelete, Me.tsbClone, Me.ToolStripSeparator2, Me.tsbComplete, Me.tsbSuccess, Me.tsbError, Me.tsbCopyAction, Me.tsbMove, Me.tsbStore, Me.ToolStripSeparator3, Me.tsbHelp, Me.tsbDonate, Me.ToolStripSeparator4, Me.tsLabel})
+        Me.tsMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbNew, Me.tsbOpen, Me.tsbSave, Me.tsbPrint, Me.toolStripSeparator, Me.tsbExecute, Me.tsbStop, Me.ToolStripSeparator1, Me.tsbDelete, Me.tsbClone, Me.ToolStripSeparator2, Me.tsbComplete, Me.tsbSuccess, Me.tsbError, Me.tsbCopyAction, Me.tsbMove, Me.tsbStore, Me.ToolStripSeparator3, Me.tsbHelp, Me.tsbDonate, Me.ToolStripSeparator4, Me.tsLabel})
         Me.tsMain.Name = "tsMain"
         Me.tsbNew.Name = "tsbNew"
         Me.tsbNew.Text = "New"
@@ -229,9 +229,9 @@ Partial Class frmMain
         Me.tsbStop.Name = "tsbStop"
         Me.tsbStop.Text = "Stop"
         Me.tsbStop.ToolTipText = "Stop the running Map"
-        Me.tbsDelete.Name = "tbsDelete"
-        Me.tbsDelete.Text = "Delete"
-        Me.tbsDelete.ToolTipText = "Delete the selected items (Del)"
+        Me.tsbDelete.Name = "tsbDelete"
+        Me.tsbDelete.Text = "Delete"
+        Me.tsbDelete.ToolTipText = "Delete the selected items (Del)"
         Me.tsbClone.Name = "tsbClone"
         Me.tsbClone.Text = "Clone"
         Me.tsbClone.ToolTipText = "Clone the selected steps (+)"
@@ -265,7 +265,7 @@ Partial Class frmMain
         '
         Me.tsTools.Dock = System.Windows.Forms.DockStyle.Left
         Me.tsTools.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.VerticalStackWithOverflow
-        Me.tsTools.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbStartPoint, Me.tsbFile, Me.tsbFolder, Me.ToolStripSeparator5, Me.tsbZip, Me.tsbExtraction, Me.tsbFTP, Me.tsbTrash, Me.tsbEmail, Me.ToolStripSeparator8, Me.tsbDownload, Me.tsbCommandPrompt, Me.tsbLaunch, Me.tsbParser, Me.ToolStripSeparator9, Me.tsbFileSystem, Me.tsbTimer, Me.tsbQuestion, Me.tbsAlert, Me.tsbInput, Me.ToolStripSeparator10, Me.tsbVariable, Me.tbsDriveAdded})
+        Me.tsTools.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbStartPoint, Me.tsbFile, Me.tsbFolder, Me.ToolStripSeparator5, Me.tsbZip, Me.tsbExtraction, Me.tsbFTP, Me.tsbTrash, Me.tsbEmail, Me.ToolStripSeparator8, Me.tsbDownload, Me.tsbCommandPrompt, Me.tsbLaunch, Me.tsbParser, Me.ToolStripSeparator9, Me.tsbFileSystem, Me.tsbTimer, Me.tsbQuestion, Me.tsbAlert, Me.tsbInput, Me.ToolStripSeparator10, Me.tsbVariable, Me.tsbDriveAdded})
         Me.tsTools.Name = "tsTools"
         Me.tsTools.ShowItemToolTips = False
         Me.tsTools.AutoSize = False
@@ -345,11 +345,11 @@ Partial Class frmMain
         Me.tsbQuestion.Size = New System.Drawing.Size(76, 22)
         Me.tsbQuestion.Text = "Question"
         Me.tsbQuestion.ToolTipText = "Question: asks the user Yes or No"
-        Me.tbsAlert.AutoSize = False
-        Me.tbsAlert.Name = "tbsAlert"
-        Me.tbsAlert.Size = New System.Drawing.Size(76, 22)
-        Me.tbsAlert.Text = "Alert"
-        Me.tbsAlert.ToolTipText = "Alert: shows a message to the user"
+        Me.tsbAlert.AutoSize = False
+        Me.tsbAlert.Name = "tsbAlert"
+        Me.tsbAlert.Size = New System.Drawing.Size(76, 22)
+        Me.tsbAlert.Text = "Alert"
+        Me.tsbAlert.ToolTipText = "Alert: shows a message to the user"
         Me.tsbInput.AutoSize = False
         Me.tsbInput.Name = "tsbInput"
         Me.tsbInput.Size = New System.Drawing.Size(76, 22)
@@ -360,12 +360,12 @@ Partial Class frmMain
         Me.tsbVariable.Size = New System.Drawing.Size(76, 22)
         Me.tsbVariable.Text = "Variable"
         Me.tsbVariable.ToolTipText = "Variable: stores the value of a Store link"
-        Me.tbsDriveAdded.AutoSize = False
-        Me.tbsDriveAdded.Name = "tbsDriveAdded"
-        Me.tbsDriveAdded.Size = New System.Drawing.Size(76, 22)
-        Me.tbsDriveAdded.Text = "Drive"
-        Me.tbsDriveAdded.ToolTipText = "Drive Added"
-        Me.tbsDriveAdded.Visible = False
+        Me.tsbDriveAdded.AutoSize = False
+        Me.tsbDriveAdded.Name = "tsbDriveAdded"
+        Me.tsbDriveAdded.Size = New System.Drawing.Size(76, 22)
+        Me.tsbDriveAdded.Text = "Drive"
+        Me.tsbDriveAdded.ToolTipText = "Drive Added"
+        Me.tsbDriveAdded.Visible = False
         '
         'flow
         '

@@ -1,4 +1,3 @@
-Imports VelviTia.MelvevanProcesses
 Imports System.IO.IsolatedStorage
 Imports Melvevan.Libraries.SavvyEngine
 Imports Lassalle.Flow
@@ -10,7 +9,7 @@ Partial Public Class frmMain
     ''' These controls are WithEvents fields, so any Handles clause that names one stops compiling
     ''' if the field is renamed or removed. Friend scope lets other code in the assembly reach them.
     ''' </summary>
-    Friend WithEvents tbsDriveAdded As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbDriveAdded As System.Windows.Forms.ToolStripButton
     Friend WithEvents tsbStop As System.Windows.Forms.ToolStripButton
     Friend WithEvents mnuNew As System.Windows.Forms.ToolStripMenuItem
     ''' <summary>
@@ -77,7 +76,7 @@ Partial Public Class frmMain
     Private WithEvents m_oMapProc As cMapProcessor
     Private m_oPrint As Lassalle.PrnFlow.PrnFlow
     Private m_bAutomatic As Boolean
-    Private m_bClonX As Boolean
+    Private m_bCloneToRight As Boolean
     Private m_bFlash As Boolean
     Private m_oCurrentNode As Lassalle.Flow.Node
 

@@ -26,7 +26,7 @@ Partial Public Class frmMain
         ' that, not the Abort flag.
         bProcessing = (Not IsNothing(m_oMapProc))
 
-        tbsDelete.Enabled = flow.SelectedItems.Count > 0
+        tsbDelete.Enabled = flow.SelectedItems.Count > 0
 
         tsbSave.Enabled = True
 
@@ -187,8 +187,8 @@ Partial Public Class frmMain
         Dim oFIO As FileInfo = Nothing
         Dim oNode As Lassalle.Flow.Node
         Dim oType As Object
-        Dim xPos As Integer = CType(e.X, Integer)
-        Dim yPos As Integer = CType(e.Y, Integer)
+        Dim xPos As Integer = e.X
+        Dim yPos As Integer = e.Y
 
         Try
 
@@ -199,7 +199,7 @@ Partial Public Class frmMain
                 'a control will be added
                 oType = e.Data.GetData("System.RuntimeType")
 
-                oNode = g_oMapMan.AddGenericNode(CType(oType, Type), CType(e.X, Integer), CType(e.Y, Integer), "")
+                oNode = g_oMapMan.AddGenericNode(CType(oType, Type), e.X, e.Y, "")
 
             ElseIf e.Data.GetDataPresent("FileDrop") Then
 
@@ -321,7 +321,7 @@ Partial Public Class frmMain
 
         Else
             'we have a possible auto run file
-            sFile = CType(My.Application.CommandLineArgs(0), String)
+            sFile = My.Application.CommandLineArgs(0)
 
             'check for map exists
             If File.Exists(sFile) AndAlso sFile.EndsWith(".fsm") Then
@@ -331,7 +331,7 @@ Partial Public Class frmMain
                 If My.Application.CommandLineArgs.Count > 1 Then
                     ' The second argument must be exactly "go" to start the map on load and mark
                     ' the run as automatic.
-                    If CType(My.Application.CommandLineArgs(1), String) = "go" Then
+                    If My.Application.CommandLineArgs(1) = "go" Then
                         m_bAutomatic = True
                         tsbExecute.PerformClick()
                     End If
@@ -378,7 +378,7 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub tbsDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbsDelete.Click
+    Private Sub tbsDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbDelete.Click
         Dim oItem As Lassalle.Flow.Item
 
         ' Always takes item 0 until the selection is empty. RemoveItem must therefore drop the
@@ -405,7 +405,7 @@ Partial Public Class frmMain
 
             Case Keys.Delete
 
-                tbsDelete.PerformClick()
+                tsbDelete.PerformClick()
 
             Case Keys.Space
 
@@ -556,7 +556,7 @@ Partial Public Class frmMain
 
     Private Sub CloneNode(ByVal oNode As Lassalle.Flow.Node)
         Dim oNew As Lassalle.Flow.Node
-        Dim tt As New ArrayList
+        Dim lstClones As New ArrayList
 
         For X As Integer = 0 To flow.SelectedItems.Count - 1
             If TypeOf flow.SelectedItems.Item(X) Is Lassalle.Flow.Node Then
@@ -571,20 +571,20 @@ Partial Public Class frmMain
                 ' Clones alternate between being placed to the right and being placed below, with
                 ' a 5-pixel gap. For an 80 by 40 node at (100, 100), one clone goes to (185, 100)
                 ' and the next to (100, 145).
-                If m_bClonX Then
+                If m_bCloneToRight Then
                     oNew.Location = New PointF(oNew.Location.X + oNew.Size.Width + 5, oNew.Location.Y)
                 Else
                     oNew.Location = New PointF(oNew.Location.X, oNew.Location.Y + oNew.Size.Height + 5)
                 End If
-                m_bClonX = (Not m_bClonX)
-                tt.Add(oNew)
+                m_bCloneToRight = (Not m_bCloneToRight)
+                lstClones.Add(oNew)
             End If
         Next
 
         ' The selection is replaced by the new clones, so a further clone starts from the copies.
         flow.SelectedItems.Clear()
 
-        For Each oNew In tt
+        For Each oNew In lstClones
             oNew.Selected = True
         Next
 
@@ -596,11 +596,11 @@ Partial Public Class frmMain
 
 #Region "More Form Based Menu Code"
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub ToolStripSeparator15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripSeparator15.Click
         tsbSave.PerformClick()
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
+    Private Sub mnuSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSaveAs.Click
         SaveAs()
     End Sub
 
@@ -664,7 +664,7 @@ Partial Public Class frmMain
         flow.DoDragDrop(GetType(cInput), DragDropEffects.Move)
     End Sub
 
-    Private Sub tbsAlert_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tbsAlert.MouseDown
+    Private Sub tbsAlert_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tsbAlert.MouseDown
         flow.DoDragDrop(GetType(cAlert), DragDropEffects.Move)
     End Sub
 
@@ -690,7 +690,7 @@ Partial Public Class frmMain
         flow.DoDragDrop(GetType(cStartEvent), DragDropEffects.Move)
     End Sub
 
-    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub ToolStripButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripSeparator15.Click
         'old sub named deprecated to stop method event conflict
         ' With no map running there is nothing to wait for, and only the save runs.
         If IsNothing(m_oMapProc) Then Exit Sub

@@ -155,7 +155,7 @@ Public Class MainWindowTests
         SelectItems(oFile)
         Raise("flow_KeyUp", New KeyEventArgs(Keys.Delete))
         Assert.Equal({CType(oFolder, Item)}, m_oWindow.flow.Items.ToArray())
-        Assert.False(m_oWindow.tbsDelete.Enabled)
+        Assert.False(m_oWindow.tsbDelete.Enabled)
     End Sub
 
     <Fact>
@@ -185,7 +185,7 @@ Public Class MainWindowTests
         Dim sMap As String = m_oTemp.Child("round.fsm")
         AddStep(Of cTimerEvent)()
         mGlobals.g_oMapPersistence.FileName = sMap
-        m_oWindow.ToolStripMenuItem1.PerformClick()
+        m_oWindow.ToolStripSeparator15.PerformClick()
         Assert.EndsWith("[" & sMap & "]", m_oWindow.Text)
         m_oWindow.tsbNew.PerformClick()
         Assert.Empty(m_oWindow.flow.Items)
