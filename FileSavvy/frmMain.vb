@@ -378,7 +378,7 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub tbsDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbDelete.Click
+    Private Sub tsbDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles tsbDelete.Click
         Dim oItem As Lassalle.Flow.Item
 
         ' Always takes item 0 until the selection is empty. RemoveItem must therefore drop the
@@ -664,7 +664,7 @@ Partial Public Class frmMain
         flow.DoDragDrop(GetType(cInput), DragDropEffects.Move)
     End Sub
 
-    Private Sub tbsAlert_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tsbAlert.MouseDown
+    Private Sub tsbAlert_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tsbAlert.MouseDown
         flow.DoDragDrop(GetType(cAlert), DragDropEffects.Move)
     End Sub
 
